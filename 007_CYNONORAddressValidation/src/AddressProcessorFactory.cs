@@ -1,0 +1,127 @@
+using CYNONOR.AddressValidation.Adapters;
+using CYNONOR.AddressValidation.Base;
+using CYNONOR.AddressValidation.Logging;
+
+namespace CYNONOR.AddressValidation;
+
+/// <summary>
+/// A factory class for generating validator objects; 
+/// This object is injectable as an abstract factory
+/// </summary>
+public class AddressProcessorFactory : IAddressProcessorFactory
+{
+ 
+   /// <summary>
+   /// Return the validator object based on the config setting
+   /// </summary>
+   /// <param name="ValidatorType">Type of the validator</param>
+   /// <returns>An IAddressValidator object</returns>
+    public IAddressValidator ValidatorGet(ResultProvider ValidatorType)
+    {
+        IAddressValidator validator = null;
+
+        switch (ValidatorType)
+        {
+            case ResultProvider.FENTARO: 
+                validator = new FENTAROAdapter();
+                break;
+
+            case ResultProvider.MMA:
+                validator = new MelissaAddressCheck();
+                break;
+
+            case ResultProvider.MAPPOINT: 
+                validator = new MapPointWebServiceAdapter();
+                break;
+
+            case ResultProvider.DC:
+                validator = new DOTSCanadaAdapter();
+                break;
+
+            case ResultProvider.COMPOSITE:
+                validator = new AddressProcessorComposite();
+                break;
+
+            case ResultProvider.BING:
+                validator = new BingMapsRestAdapter(new HttpService());
+                break;
+
+            case ResultProvider.ESRI:
+                validator = new EsriGeocoder(new HttpService());
+                break;
+
+            case ResultProvider.GOOGLE:
+                validator = new GoogleAdapter();
+                break;
+        }
+
+        // We don't want to log whenever we are creating composite, because its contained processors are already logged
+        if (ValidatorType != ResultProvider.COMPOSITE && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        {
+            validator = new LoggingAddressValidator(validator);
+        }
+
+        return validator;
+    }
+
+    /// <summary>
+    /// Return the validator object based on the config setting, optionally wrapped for suite validation
+    /// </summary>
+    /// <param name="ValidatorType">Type of the validator</param>
+    /// <returns>An IAddressValidator object</returns>
+    public IAddressValidator ValidatorGet(ResultProvider ValidatorType, bool ValidateSuite)
+    {
+        IAddressValidator validator = ValidatorGet(ValidatorType);
+
+        // The suite wrapper goes outside any logging wrapper.
+        if (ValidateSuite)
+            return new SuiteValidatorAdapter(validator);
+        else
+            return validator;
+    }
+
+    /// <summary>
+    /// Return the geocoder object based on the config setting
+    /// </summary>
+    /// <param name="ValidatorType">Type of the geocoder</param>
+    /// <returns>An IAddressGeocoder object designed just for geocoding</returns>
+    public IAddressGeocoder GeocoderGet(ResultProvider ValidatorType)
+    {
+        // DC has no geocoder, so it falls through to null here.
+        IAddressGeocoder geocoder = null;
+
+        switch (ValidatorType)
+        {
+            case ResultProvider.MMA:
+                geocoder = new MelissaGeocoder();
+                break;
+            case ResultProvider.MAPPOINT:
+                geocoder = new MapPointWebServiceAdapter();
+                break;
+            case ResultProvider.COMPOSITE:
+                geocoder = new AddressProcessorComposite();
+                break;
+            case ResultProvider.FENTARO:
+                geocoder = new FENTAROAdapter();
+                break;
+            case ResultProvider.BING:
+                geocoder = new BingMapsRestAdapter(new HttpService());
+                break;
+            case ResultProvider.ESRI:
+                geocoder = new EsriGeocoder(new HttpService());
+                break;
+            case ResultProvider.GOOGLE:
+                geocoder = new GoogleAdapter();
+                break;
+        }
+        
+        // We don't want to log whenever we are creating composite, because its contained processors are already logged
+        if (ValidatorType != ResultProvider.COMPOSITE && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        {
+            geocoder = new LoggingAddressGeocoder(geocoder);
+        }
+
+        return geocoder;
+
+    }
+}
