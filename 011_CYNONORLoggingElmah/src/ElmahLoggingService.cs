@@ -41,6 +41,11 @@ namespace CYNONOR.Logging.Elmah
             Error(Message, Exception);
         }
 
+        public void Info<T>(T Value)
+        {
+            Error(Convert.ToString(Value));
+        }
+
         public void Warn(string Message)
         {
             Error(Message);
