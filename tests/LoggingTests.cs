@@ -50,7 +50,7 @@ namespace Geography.Tests
                 Assert.Same(result, validator.Validate(result.Address));
             }
 
-            var file = Path.Combine(Environment.CurrentDirectory, "Logs", $"AddressValidationLog_{DateTime.Now:yyyyMM}.csv");
+            var file = Path.Combine("/tmp/geography-tests/Logs", $"AddressValidationLog_{DateTime.Now:yyyyMM}.csv");
             var lines = File.ReadAllLines(file);
             Assert.StartsWith("ResultProvider,ResultType,", lines[0]);
             Assert.Contains(lines, l => l.StartsWith("3,1,") && l.Contains($"\"{street}\"") && l.Contains(",True,"));
