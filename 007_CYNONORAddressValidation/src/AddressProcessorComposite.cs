@@ -198,7 +198,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     /// <returns></returns>
     public AddressCleanseResult ValidateAndGeocode(IAddress Address)
     {
-        return ValidateAndGeocode(Address, ResultProvider.COMPOSITE, ResultProvider.COMPOSITE);
+        return ValidateAndGeocode(Address, ResultProvider.Composite, ResultProvider.Composite);
     }
 
     /// <summary>
@@ -207,7 +207,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     /// </summary>
     public AddressCleanseResult ValidateAndGeocodeWithSuite(IAddress Address)
     {
-        var val_result = ValidateAndGeocode(Address, ResultProvider.COMPOSITE, ResultProvider.COMPOSITE);
+        var val_result = ValidateAndGeocode(Address, ResultProvider.Composite, ResultProvider.Composite);
         SuiteValidator suiteValidator = new SuiteValidator();
         suiteValidator.ValidateSuite(val_result.ResultList[0]);
         val_result.IsValid = val_result.ResultList[0].IsValid;
@@ -286,7 +286,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
         {
             //sub result already prioritized
             if (_address_process_result.IsValid)
-                if (_address_process_result.ResultType == ResultType.VALIDATION)
+                if (_address_process_result.ResultType == ResultType.AddressValidation)
                 {
                     // Checks provider priority using the configured validator order; a
                     // lower-priority valid result never replaces a higher-priority one.
@@ -295,7 +295,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
                         ResultCopy(_address_process_result, Result);
                     }
                     // if the composite result comes from MELISSA, MAPPOINT or BING, take zip4, dp and cd from this result
-                    if (Result.ResultProvider == ResultProvider.MELISSA || Result.ResultProvider == ResultProvider.MAPPOINT || Result.ResultProvider == ResultProvider.BING)
+                    if (Result.ResultProvider == ResultProvider.Melissa || Result.ResultProvider == ResultProvider.MapPointWebService || Result.ResultProvider == ResultProvider.BingMaps)
                     {
                         // Result.Address is the same object as the copied sub-result's Address, so
                         // this also changes that sub-result.
@@ -306,12 +306,12 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
 
                     // Delivery type always comes from the MMA result when that result is valid,
                     // whichever provider won.
-                    if (_address_process_result.ResultProvider == ResultProvider.MMA && _address_process_result.IsValid)
+                    if (_address_process_result.ResultProvider == ResultProvider.Melissa && _address_process_result.IsValid)
                     {
                         Result.Address.DeliveryType = _address_process_result.Address.DeliveryType;
                     }
                 }
-                else if (_address_process_result.ResultType == ResultType.GEOCODING)
+                else if (_address_process_result.ResultType == ResultType.AddressGeocode)
                 {
                     // Geocoding results are ranked by LatLong quality rather than by provider
                     // order.
@@ -336,7 +336,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
             // Only the first MMA sub-result is used for the DPV data.
             foreach (AddressProcessResult _address_process_result in Result.SubResults)
             {
-                if (_address_process_result.ResultProvider == ResultProvider.MMA)
+                if (_address_process_result.ResultProvider == ResultProvider.Melissa)
                 {
                     mmaResult = _address_process_result;
                     break;

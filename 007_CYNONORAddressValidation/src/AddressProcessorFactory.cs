@@ -26,37 +26,37 @@ public class AddressProcessorFactory : IAddressProcessorFactory
                 validator = new FENTAROAdapter();
                 break;
 
-            case ResultProvider.MMA:
+            case ResultProvider.Melissa:
                 validator = new MelissaAddressCheck();
                 break;
 
-            case ResultProvider.MAPPOINT: 
+            case ResultProvider.MapPointWebService: 
                 validator = new MapPointWebServiceAdapter();
                 break;
 
-            case ResultProvider.DC:
+            case ResultProvider.DOTS:
                 validator = new DOTSCanadaAdapter();
                 break;
 
-            case ResultProvider.COMPOSITE:
+            case ResultProvider.Composite:
                 validator = new AddressProcessorComposite();
                 break;
 
-            case ResultProvider.BING:
+            case ResultProvider.BingMaps:
                 validator = new BingMapsRestAdapter(new HttpService());
                 break;
 
-            case ResultProvider.ESRI:
+            case ResultProvider.EsriNALocator:
                 validator = new EsriGeocoder(new HttpService());
                 break;
 
-            case ResultProvider.GOOGLE:
+            case ResultProvider.Google:
                 validator = new GoogleAdapter();
                 break;
         }
 
         // We don't want to log whenever we are creating composite, because its contained processors are already logged
-        if (ValidatorType != ResultProvider.COMPOSITE && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        if (ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
         {
             validator = new LoggingAddressValidator(validator);
         }
@@ -92,31 +92,31 @@ public class AddressProcessorFactory : IAddressProcessorFactory
 
         switch (ValidatorType)
         {
-            case ResultProvider.MMA:
+            case ResultProvider.Melissa:
                 geocoder = new MelissaGeocoder();
                 break;
-            case ResultProvider.MAPPOINT:
+            case ResultProvider.MapPointWebService:
                 geocoder = new MapPointWebServiceAdapter();
                 break;
-            case ResultProvider.COMPOSITE:
+            case ResultProvider.Composite:
                 geocoder = new AddressProcessorComposite();
                 break;
             case ResultProvider.FENTARO:
                 geocoder = new FENTAROAdapter();
                 break;
-            case ResultProvider.BING:
+            case ResultProvider.BingMaps:
                 geocoder = new BingMapsRestAdapter(new HttpService());
                 break;
-            case ResultProvider.ESRI:
+            case ResultProvider.EsriNALocator:
                 geocoder = new EsriGeocoder(new HttpService());
                 break;
-            case ResultProvider.GOOGLE:
+            case ResultProvider.Google:
                 geocoder = new GoogleAdapter();
                 break;
         }
         
         // We don't want to log whenever we are creating composite, because its contained processors are already logged
-        if (ValidatorType != ResultProvider.COMPOSITE && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        if (ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
         {
             geocoder = new LoggingAddressGeocoder(geocoder);
         }

@@ -29,7 +29,7 @@ namespace CYNONOR.AddressValidation.Adapters
         {
             if (this.CanValidate(Address))
             {
-                return this.ValidateAndGeocode(Address, Base.ResultType.Validate);
+                return this.ValidateAndGeocode(Address, Base.ResultType.AddressValidation);
             }
 
             // A null return means the country is not allowed, not that the address failed to
@@ -63,7 +63,7 @@ namespace CYNONOR.AddressValidation.Adapters
         {
             if (this.CanGeocode(Address))
             {
-                return this.ValidateAndGeocode(Address, Base.ResultType.Geocode);
+                return this.ValidateAndGeocode(Address, Base.ResultType.AddressGeocode);
             }
 
             return null;

@@ -27,7 +27,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
         protected override Base.AddressProcessResult AddressFind(cynonor.IAddress Address, Base.ResultType AddressResultType)
         {
-            Base.AddressProcessResult addressResult = new Base.AddressProcessResult() { IsValid = false, ResultProvider = cynonor.ResultProvider.Bing, ResultType = AddressResultType };
+            Base.AddressProcessResult addressResult = new Base.AddressProcessResult() { IsValid = false, ResultProvider = cynonor.ResultProvider.BingMaps, ResultType = AddressResultType };
 
             //call Bing geocode service
             BMGeoService.Address bingAddress = new BMGeoService.Address()
@@ -232,7 +232,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
         private Base.LatLongSource GetLatLongSource(string CalculationMethod, string EntityType)
         {
-            Base.LatLongSource returnValue = Base.LatLongSource.Unknown;
+            Base.LatLongSource returnValue = Base.LatLongSource.Other;
 
             // Postcode1 results are labelled as postal code precision whatever calculation method
             // was used.
@@ -250,7 +250,7 @@ namespace CYNONOR.AddressValidation.Adapters
                         returnValue = Base.LatLongSource.Address;
                         break;
                     default:
-                        returnValue = Base.LatLongSource.GeographicCenter;
+                        returnValue = Base.LatLongSource.Other;
                         break;
                 }
             }
@@ -270,7 +270,7 @@ namespace CYNONOR.AddressValidation.Adapters
         public BingMapsAdapterOLD()
             : base(new string[] { "US", "USA", "CA" })
         {
-            _resultProvider = Base.ResultProvider.Bing;
+            _resultProvider = Base.ResultProvider.BingMaps;
         }
     }
 }

@@ -133,25 +133,25 @@ namespace CYNONOR.AddressValidation.Adapters
 
         private LatLongSource GetLatLongSource(string CalculationMethod, string EntityType)
         {
-            LatLongSource result = LatLongSource.Unknown;
+            LatLongSource result = LatLongSource.Other;
 
             // A postcode-level entity is treated as a city centre, whatever its calculation
             // method.
             if (EntityType == "Postcode1")
-                result = LatLongSource.CityCenter;
+                result = LatLongSource.Other;
             else
             {
                 switch (CalculationMethod)
                 {
                     case "Rooftop":
-                        result = LatLongSource.AddressPoint;
+                        result = LatLongSource.Rooftop;
                         break;
                     case "InterpolationOffset":
                     case "Interpolation":
-                        result = LatLongSource.Interpolation;
+                        result = LatLongSource.Address;
                         break;
                     default:
-                        result = LatLongSource.EstimatedCenter;
+                        result = LatLongSource.Other;
                         break;
                 }
             }

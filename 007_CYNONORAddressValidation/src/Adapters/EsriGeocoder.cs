@@ -85,7 +85,7 @@ namespace CYNONOR.AddressValidation.Adapters
             // finds no candidate still returns the address that was asked about.
             AddressProcessResult addressResult = new AddressProcessResult();
             addressResult.IsValid = false;
-            addressResult.ResultProvider = ResultProvider.EsriGeocode;
+            addressResult.ResultProvider = ResultProvider.EsriNALocator;
             addressResult.ResultType = AddressResultType;
             addressResult.LatLong = new LatLong();
             addressResult.Address = new AddressCleansed
@@ -243,7 +243,7 @@ namespace CYNONOR.AddressValidation.Adapters
                 // Every type that is not named here, including Locality and POI, falls to the
                 // geographic centre.
                 default:
-                    return LatLongSource.GeographicCenter;
+                    return LatLongSource.Other;
             }
         }
 
@@ -304,7 +304,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
             // _resultProvider is set on this class as the Base class to get the cached static variable results.
             // This is where we set it for this class.
-            this._resultProvider = ResultProvider.EsriGeocode;
+            this._resultProvider = ResultProvider.EsriNALocator;
         }
     }
 }

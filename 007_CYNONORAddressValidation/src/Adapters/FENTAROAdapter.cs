@@ -32,7 +32,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
 					_encodingOptions = new ZIPFOURce.ZIPFOURceEncode.TEncodingOptions();
 					_encodingOptions.FirmAsIs = true;
-					_encodingOptions.ReturnCase = ZIPFOURce.ZIPFOURceEncode.ECase.PropercaseAll;
+					_encodingOptions.ReturnCase = ZIPFOURce.ZIPFOURceEncode.ECase.Mixed;
 					_encodingOptions.HyphenateZIPCode = true;
 					_encodingOptions.StandardizeCity = true;
 					_encodingOptions.StandardizeDeliveryAddress = true;
@@ -152,7 +152,7 @@ namespace CYNONOR.AddressValidation.Adapters
 			}
 			else
 			{
-				result.DPVResult = Base.DPVResult.NotUsed;
+				result.DPVResult = Base.DPVResult.None;
 			}
 
 			result.ResultProviderVersion = string.Format("Version: {0}", _zipFource.ZIPFOURceVersion.Trim());
@@ -197,7 +197,7 @@ namespace CYNONOR.AddressValidation.Adapters
 		public Base.AddressProcessResult Geocode(Base.IAddress Address)
 		{
 			Base.AddressProcessResult result = new Base.AddressProcessResult();
-			result.ResultType = Base.ResultType.LatLong;
+			result.ResultType = Base.ResultType.AddressGeocode;
 			result.ResultProvider = Base.ResultProvider.FENTARO;
 
 			Initialize();

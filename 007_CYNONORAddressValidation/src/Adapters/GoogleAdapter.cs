@@ -87,19 +87,19 @@ namespace CYNONOR.AddressValidation.Adapters
 
         private LatLongSource GetLatLongSource(string LocationType)
         {
-            LatLongSource result = LatLongSource.Unknown;
+            LatLongSource result = LatLongSource.Other;
             // Throws if location_type is null. Codes not listed here map to Unknown.
             switch (LocationType.ToUpper())
             {
                 case "ROOFTOP":
-                    result = LatLongSource.AddressPoint;
+                    result = LatLongSource.Rooftop;
                     break;
                 case "RANGE_INTERPOLATED":
                 // Geometric-centre and approximate locations are grouped with interpolation, not
                 // kept as a separate level.
                 case "GEOMETRIC_CENTER":
                 case "APPROXIMATE":
-                    result = LatLongSource.Interpolation;
+                    result = LatLongSource.Address;
                     break;
             }
             return result;

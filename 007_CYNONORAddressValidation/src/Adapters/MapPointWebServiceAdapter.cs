@@ -32,7 +32,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
 		public AddressProcessResult Validate(IAddress Address)
 		{
-			return ValidateAndGeocode(Address, ResultType.AddressOnly);
+			return ValidateAndGeocode(Address, ResultType.AddressValidation);
 		}
 
 		/// <summary>
@@ -64,7 +64,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
 		public AddressProcessResult Geocode(IAddress Address)
 		{
-			var Result = ValidateAndGeocode(Address, ResultType.LatLongOnly);
+			var Result = ValidateAndGeocode(Address, ResultType.AddressGeocode);
 			return Result;
 		}
 
@@ -144,7 +144,7 @@ namespace CYNONOR.AddressValidation.Adapters
 			var result = new AddressProcessResult();
 
 			result.ResultType = AddressResultType;
-			result.ResultProvider = ResultProvider.MicrosoftMapPoint;
+			result.ResultProvider = ResultProvider.MapPointWebService;
 
 			if (!poBoxRegEx.IsMatch(Address.StreetAddress.Trim()))
 			{
@@ -176,7 +176,7 @@ namespace CYNONOR.AddressValidation.Adapters
 					if ((MatchedMethod == Convert.ToInt32(MatchMethod.Address)) | (MatchedMethod == Convert.ToInt32(MatchMethod.ReverseGeocodedAddress)))
 					{
 						Location = Results.Results[0].BestViewableLocation;
-						if (AddressResultType == ResultType.AddressOnly)
+						if (AddressResultType == ResultType.AddressValidation)
 						{
 							PostalCodeBase = Location.Address.PostalCode;
 							// A postal code like "98052-6399" splits into base "98052" and plus-4
@@ -201,11 +201,11 @@ namespace CYNONOR.AddressValidation.Adapters
 						// is marked street level.
 						if (MatchedMethod == Convert.ToInt32(MatchMethod.ReverseGeocodedAddress))
 						{
-							result.LatLong.LatLongSource = LatLongSource.MSRoofToap;
+							result.LatLong.LatLongSource = LatLongSource.Rooftop;
 						}
 						else
 						{
-							result.LatLong.LatLongSource = LatLongSource.MSStreetLevel;
+							result.LatLong.LatLongSource = LatLongSource.Address;
 						}
 
 						result.IsValid = true;

@@ -63,7 +63,7 @@ namespace CYNONOR.AddressValidation.Adapters
 		{
 			AddressProcessResult result = new AddressProcessResult();
 
-			result.ResultType = ResultType.Full;
+			result.ResultType = ResultType.AddressValidation;
 			result.ResultProvider = ResultProvider.Melissa;
 			result.ResultProviderVersion = String.Format("Build: {0}, Database Date: {1}", _melissa.GetBuildNumber(), _melissa.GetDatabaseDate().ToShortDateString());
 
@@ -143,20 +143,20 @@ namespace CYNONOR.AddressValidation.Adapters
 		/// </summary>
 		private DPVResult DPVResultGet(string DPVFootnotes)
 		{
-			DPVResult result = DPVResult.NotAnalyzed;
+			DPVResult result = DPVResult.None;
 			if (DPVFootnotes.Contains("AA"))
 			{
 				if (DPVFootnotes.Contains("BB"))
-					result = DPVResult.Confirmed;
+					result = DPVResult.PrimaryAndSecondaryAddressValidated;
 				else if (DPVFootnotes.Contains("CC"))
-					result = DPVResult.Unconfirmed;
+					result = DPVResult.SecondaryAddressInfoIncorrect;
 				else if (DPVFootnotes.Contains("N1"))
-					result = DPVResult.Ignored;
+					result = DPVResult.SecondaryAddressInfoMissing;
 				else
-					result = DPVResult.NotConfirmed;
+					result = DPVResult.PrimaryAndSecondaryAddressNotValidated;
 			}
 			else
-				result = DPVResult.NotConfirmed;
+				result = DPVResult.PrimaryAndSecondaryAddressNotValidated;
 			return result;
 		}
 

@@ -78,7 +78,7 @@ namespace CYNONOR.AddressValidation.Adapters
 		private Base.AddressProcessResult LatLongGetUSA(string ZipCode, string Zip4)
 		{
 			Base.AddressProcessResult result = new Base.AddressProcessResult();
-			result.ResultType = Base.ResultType.LatLong;
+			result.ResultType = Base.ResultType.AddressGeocode;
 			result.ResultProvider = Base.ResultProvider.Melissa;
 
 			try
@@ -105,11 +105,11 @@ namespace CYNONOR.AddressValidation.Adapters
 						// whatever the status code.
 						if (Zip4 == "0000")
 						{
-							result.LatLong.LatLongSource = Base.LatLongSource.ZipCodeCenter;
+							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 						}
 						else if (defaultAddress.StatusCode == "R")
 						{
-							result.LatLong.LatLongSource = Base.LatLongSource.ZIP7;
+							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 						}
 						else
 						{
@@ -121,7 +121,7 @@ namespace CYNONOR.AddressValidation.Adapters
 						result.IsValid = true;
 						result.LatLong.Latitude = defaultAddress.Latitude;
 						result.LatLong.Longitude = defaultAddress.Longitude;
-						result.LatLong.LatLongSource = Base.LatLongSource.ZipCodeCenter;
+						result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 						result.ResultProviderVersion = defaultAddress.MelissaGeoVersion;
 					}
 					else
@@ -142,7 +142,7 @@ namespace CYNONOR.AddressValidation.Adapters
 							result.IsValid = true;
 							result.LatLong.Latitude = original.Latitude;
 							result.LatLong.Longitude = original.Longitude;
-							result.LatLong.LatLongSource = Base.LatLongSource.ZipCodeCenter;
+							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 							result.ResultProviderVersion = original.MelissaGeoVersion;
 						}
 					}
@@ -169,10 +169,10 @@ namespace CYNONOR.AddressValidation.Adapters
 		private Base.AddressProcessResult LatLongGetCanada(Base.IAddress Address)
 		{
 			Base.AddressProcessResult result = new Base.AddressProcessResult();
-			result.ResultType = Base.ResultType.LatLong;
+			result.ResultType = Base.ResultType.AddressGeocode;
 			result.ResultProvider = Base.ResultProvider.Melissa;
 			// CountryCenter and IsValid false stay set when no usable row comes back.
-			result.LatLong.LatLongSource = Base.LatLongSource.CountryCenter;
+			result.LatLong.LatLongSource = Base.LatLongSource.Other;
 			result.IsValid = false;
 
 			var openAddress = GetPostalCodeInfo(Address.PostalCode, Address.PostalCodeExtended);

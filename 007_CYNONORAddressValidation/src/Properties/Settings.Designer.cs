@@ -9,5 +9,15 @@ namespace CYNONOR.AddressValidation.Properties {
                 return defaultInstance;
             }
         }
+        
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.SpecialSettingAttribute(global::System.Configuration.SpecialSetting.WebServiceUrl)]
+        [global::System.Configuration.DefaultSettingValueAttribute("http://findv3.mappoint.net/Find-30/FindService.asmx")]
+        public string CYNONOR_AddressValidation_MapPointWS_FindService {
+            get {
+                return ((string)(this["CYNONOR_AddressValidation_MapPointWS_FindService"]));
+            }
+        }
     }
 }
