@@ -28,7 +28,7 @@ namespace CYNONOR.Services.Geography.Web
             var geoConnString = System.Configuration.ConfigurationManager.ConnectionStrings["Geography.Connection"].ConnectionString;
             // The lambda builds a new GeographyDbContext on each resolution, and the name lets
             // callers ask for this context specifically.
-            For<System.Data.Entity.DbContext>().Use(() => new CYNONOR.Services.Geography.Infrastructure.Model.Geography.GeographyDbContext(geoConnString)).Named("GeographyContext");
+            For<System.Data.Entity.DbContext>().Use(() => new CYNONOR.Services.Geography.Infrastructure.Model.GeographyDbContext(geoConnString)).Named("GeographyContext");
             
             // Scanning both assemblies lets every ICommand<,> implementation register against its
             // closed interface without listing handlers by hand.

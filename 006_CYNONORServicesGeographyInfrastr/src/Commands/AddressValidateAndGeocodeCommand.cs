@@ -94,11 +94,11 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
             {
                 Core.Model.AddressProcessResult errorResult;
 
-                // Error text is preferred from Baird first, then MelissaData, then Google.
-                errorResult = FindResult(result.ValidateResultList, ResultProvider.Baird);
+                // Error text is preferred from FENTARO first, then Melissa, then Google.
+                errorResult = FindResult(result.ValidateResultList, ResultProvider.FENTARO);
                 if (errorResult == null)
                 {
-                    errorResult = FindResult(result.ValidateResultList, ResultProvider.MelissaData);
+                    errorResult = FindResult(result.ValidateResultList, ResultProvider.Melissa);
                 }
                 if (errorResult == null)
                 {
@@ -111,8 +111,8 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
             }
             if (!processResult.IsValid)
             {
-                // The geocode error text is taken only from a Baird result.
-                Core.Model.AddressProcessResult errorResult = FindResult(result.GeocodeResultList, ResultProvider.Baird);
+                // The geocode error text is taken only from a FENTARO result.
+                Core.Model.AddressProcessResult errorResult = FindResult(result.GeocodeResultList, ResultProvider.FENTARO);
 
                 if (errorResult != null)
                 {

@@ -8,16 +8,16 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
     /// <summary>
     /// Splits a US address into its parts through the provider's parser.
     /// </summary>
-    public class ParseAddressCommand : ICommand<Address, Services.Geography.Core.Model.ParsedAddress>
+    public class ParseAddressCommand : ICommand<Address, Core.Model.ParsedAddress>
     {
         public bool CanExecute(Address Address)
         {
             return Address.CountryCode == "US";
         }
 
-        public Services.Geography.Core.Model.ParsedAddress Execute(Address Address)
+        public Core.Model.ParsedAddress Execute(Address Address)
         {
-            Services.Geography.Core.Model.ParsedAddress result = new Services.Geography.Core.Model.ParsedAddress();
+            Core.Model.ParsedAddress result = new Core.Model.ParsedAddress();
 
             using (var provider = new MelissaAddressParse())
             {

@@ -30,8 +30,8 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
             {
                 // Codes are joined with commas and that same comma is passed as the separator, so
                 // a code that itself contains a comma would be split in two.
-                provider.PostalCodeValidateList(String.Join(",", Request.PostalCodes), ',', ref validCodes,
-                    ref badCodes, ref duplicateCodes);
+                provider.PostalCodeValidateList(String.Join(",", Request.PostalCodes), ',', out validCodes,
+                    out badCodes, out duplicateCodes);
             }
 
             // Each category is returned as one comma-joined string; an empty category gives an
