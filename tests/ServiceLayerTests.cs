@@ -56,7 +56,7 @@ namespace Geography.Tests
             Assert.Equal(HttpStatusCode.OK, status);
             Assert.Contains("hello!", body);
             var log = Assert.Single(_data.Rows.OfType<ServiceLog>());
-            Assert.Equal((99, 5, "Echo", "test-agent"), (log.ServiceID, log.ApplicationID, log.ServiceOperation, log.UserAgent));
+            Assert.Equal((99, 5, "Echo", "test-agent", "127.0.0.1"), (log.ServiceID, log.ApplicationID, log.ServiceOperation, log.UserAgent, log.IPAddress));
             Assert.Equal((log.ServiceLogID, "hello", "hello!"), EchoLogger.Last);
         }
 

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.ObjectModel;
 using System.Linq;
+using System.Net;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 using System.ServiceModel.Description;
@@ -44,6 +45,7 @@ namespace CYNONOR.Services.WCF.Container
             foreach (var endpoint in serviceHostBase.ChannelDispatchers.OfType<ChannelDispatcher>().SelectMany(c => c.Endpoints))
             {
                 endpoint.DispatchRuntime.InstanceProvider = new StructureMapInstanceProvider(_container, serviceDescription.ServiceType);
+                endpoint.DispatchRuntime.MessageInspectors.Add(new RemoteEndpointInspector());
             }
         }
 
@@ -74,5 +76,33 @@ namespace CYNONOR.Services.WCF.Container
         }
 
         public void ReleaseInstance(InstanceContext instanceContext, object instance) { }
+    }
+
+    /// <summary>
+    /// Mono's web host gives a request no RemoteEndpointMessageProperty; this adds it from the
+    /// listener's request, so that the client's address can be read as on .NET.
+    /// </summary>
+    public class RemoteEndpointInspector : IDispatchMessageInspector
+    {
+        public object AfterReceiveRequest(ref Message request, IClientChannel channel, InstanceContext instanceContext)
+        {
+            if (!request.Properties.ContainsKey(RemoteEndpointMessageProperty.Name))
+            {
+                var listenerContext = Property(Property(OperationContext.Current.RequestContext, "Context"), "Source") as HttpListenerContext;
+                var endpoint = listenerContext?.Request.RemoteEndPoint;
+                if (endpoint != null)
+                {
+                    request.Properties[RemoteEndpointMessageProperty.Name] = new RemoteEndpointMessageProperty(endpoint.Address.ToString(), endpoint.Port);
+                }
+            }
+            return null;
+        }
+
+        public void BeforeSendReply(ref Message reply, object correlationState) { }
+
+        private static object Property(object Source, string Name)
+        {
+            return Source?.GetType().GetProperty(Name)?.GetValue(Source);
+        }
     }
 }

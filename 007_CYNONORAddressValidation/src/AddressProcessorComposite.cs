@@ -32,7 +32,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     {
         //Default to new factory                
         _addressProcessorFactory = new AddressProcessorFactory();
-        // Each entry becomes a processor in ResultProvidersLoad, so a COMPOSITE entry here would
+        // Each entry becomes a processor in ResultProvidersLoad, so a Composite entry here would
         // have the factory build a composite inside a composite.
         _validatorProviderList = AddressValidationConfig.ValidateProviderOrderGet();
         _geocoderProviderList = AddressValidationConfig.GeocodeProviderOrderGet();             
@@ -224,7 +224,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     public AddressCleanseResult ValidateAndGeocode(IAddress Address, ResultProvider Validator, ResultProvider Geocoder)
     {
         AddressCleanseResult Result = new AddressCleanseResult();
-        // Builds fresh processors for each call instead of reusing the loaded lists; COMPOSITE
+        // Builds fresh processors for each call instead of reusing the loaded lists; Composite
         // here builds a new composite that reads config again.
         IAddressValidator validator = _addressProcessorFactory.ValidatorGet(Validator);
         AddressProcessResult validate_result;
@@ -294,7 +294,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
                     {
                         ResultCopy(_address_process_result, Result);
                     }
-                    // if the composite result comes from MELISSA, MAPPOINT or BING, take zip4, dp and cd from this result
+                    // if the composite result comes from Melissa, MapPointWebService or BingMaps, take zip4, dp and cd from this result
                     if (Result.ResultProvider == ResultProvider.Melissa || Result.ResultProvider == ResultProvider.MapPointWebService || Result.ResultProvider == ResultProvider.BingMaps)
                     {
                         // Result.Address is the same object as the copied sub-result's Address, so
@@ -304,7 +304,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
                         Result.Address.CheckDigit = _address_process_result.Address.CheckDigit;
                     }
 
-                    // Delivery type always comes from the MMA result when that result is valid,
+                    // Delivery type always comes from the Melissa result when that result is valid,
                     // whichever provider won.
                     if (_address_process_result.ResultProvider == ResultProvider.Melissa && _address_process_result.IsValid)
                     {
@@ -333,7 +333,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
             Result.Address.PostalCodeExtended = Address.PostalCodeExtended;
             // copy the footnote, dpv as well
             AddressProcessResult mmaResult = null;
-            // Only the first MMA sub-result is used for the DPV data.
+            // Only the first Melissa sub-result is used for the DPV data.
             foreach (AddressProcessResult _address_process_result in Result.SubResults)
             {
                 if (_address_process_result.ResultProvider == ResultProvider.Melissa)

@@ -171,7 +171,7 @@ namespace CYNONOR.AddressValidation.Adapters
 			Base.AddressProcessResult result = new Base.AddressProcessResult();
 			result.ResultType = Base.ResultType.AddressGeocode;
 			result.ResultProvider = Base.ResultProvider.Melissa;
-			// CountryCenter and IsValid false stay set when no usable row comes back.
+			// Other and IsValid false stay set when no usable row comes back.
 			result.LatLong.LatLongSource = Base.LatLongSource.Other;
 			result.IsValid = false;
 
