@@ -16,6 +16,20 @@ namespace ADDRESSOBJECTLib
         InitializeOk = 0
     }
 
+    /// <summary>
+    /// A COM DATE. tlbimp gives DATE as System.DateTime, which Mono's COM interop refuses (it has
+    /// no StructLayout); this passes as the DATE's double and converts to and from DateTime, so
+    /// callers keep their DateTime.
+    /// </summary>
+    [StructLayout(LayoutKind.Sequential)]
+    public struct OleDate
+    {
+        private double _value;
+        public static implicit operator DateTime(OleDate Date) => DateTime.FromOADate(Date._value);
+        public static implicit operator OleDate(DateTime Date) => new OleDate { _value = Date.ToOADate() };
+        public string ToShortDateString() => ((DateTime)this).ToShortDateString();
+    }
+
     [ComImport, Guid("8E5E3377-E4FC-5042-AFEB-4247FF70888C"), InterfaceType(ComInterfaceType.InterfaceIsDual)]
     public interface IAddressCheck
     {
@@ -24,10 +38,10 @@ namespace ADDRESSOBJECTLib
         void SetPathToDPVFiles(string Path);
         AddressObjectErrorCodes InitializeDataFiles();
         string GetInitializeErrorString();
-        DateTime GetLicenseExpirationDate();
-        DateTime GetUSExpirationDate();
+        OleDate GetLicenseExpirationDate();
+        OleDate GetUSExpirationDate();
         string GetBuildNumber();
-        DateTime GetDatabaseDate();
+        OleDate GetDatabaseDate();
         void ClearProperties();
         int VerifyAddress();
         string Address { get; set; }
@@ -141,7 +155,7 @@ namespace ADDRESSOBJECTLib
         AddressObjectErrorCodes Initialize(string DataPath, string IndexPath, string Reserved);
         string GetInitializeErrorString();
         string GetBuildNumber();
-        DateTime GetDatabaseDate();
+        OleDate GetDatabaseDate();
         int FindZip(string Zip, int Mode);
         int FindZipNext();
         string AreaCode { get; }
