@@ -103,16 +103,17 @@ namespace Geography.Tests
             Assert.Equal(new[] { area, prefix, suffix, extension }, new[] { phone.AreaCode, phone.Prefix, phone.Suffix, phone.Extension });
             Assert.Equal(formatted, phone.FormattedPhone);
         }
+    }
 
-        class FixedValidator : IAddressValidator
-        {
-            readonly AddressProcessResult _result;
-            public FixedValidator(AddressProcessResult result) { _result = result; }
-            public bool CanValidate(IAddress Address) => true;
-            public AddressProcessResult Validate(IAddress Address) => _result;
-            public List<AddressProcessResult> ValidateList(List<IAddress> AddressList) => AddressList.Select(Validate).ToList();
-            public DateTime? GetExpirationDate() => null;
-            public void Dispose() { }
-        }
+    /// <summary>A validator that answers every address with the same result.</summary>
+    class FixedValidator : IAddressValidator
+    {
+        readonly AddressProcessResult _result;
+        public FixedValidator(AddressProcessResult result) { _result = result; }
+        public bool CanValidate(IAddress Address) => true;
+        public AddressProcessResult Validate(IAddress Address) => _result;
+        public List<AddressProcessResult> ValidateList(List<IAddress> AddressList) => AddressList.Select(Validate).ToList();
+        public DateTime? GetExpirationDate() => null;
+        public void Dispose() { }
     }
 }

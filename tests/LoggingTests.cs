@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Linq;
 using CYNONOR.AddressValidation.Base;
 using CYNONOR.AddressValidation.Logging;
 using CYNONOR.Logging;
@@ -66,17 +65,6 @@ namespace Geography.Tests
             public void Warn(string Message) => _calls.Add(_name + ":" + Message); public void Warn(string Message, Exception Exception) { }
             public void Error(string Message) { } public void Error(string Message, Exception Exception) { }
             public void Fatal(string Message) { } public void Fatal(string Message, Exception Exception) { }
-        }
-
-        class FixedValidator : IAddressValidator
-        {
-            readonly AddressProcessResult _result;
-            public FixedValidator(AddressProcessResult result) { _result = result; }
-            public bool CanValidate(IAddress Address) => true;
-            public AddressProcessResult Validate(IAddress Address) => _result;
-            public List<AddressProcessResult> ValidateList(List<IAddress> AddressList) => AddressList.Select(Validate).ToList();
-            public DateTime? GetExpirationDate() => null;
-            public void Dispose() { }
         }
     }
 }
