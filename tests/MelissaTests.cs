@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Configuration;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -88,17 +87,11 @@ namespace Geography.Tests
         public void Postal_code_validation_sorts_good_bad_and_duplicate_codes_and_logs_them_when_enabled()
         {
             // tests/App.config keeps EnableLogging off; it is on for this call only.
-            var settings = ((AddressValidationConfig)ConfigurationManager.GetSection("AddressValidation")).Settings;
-            settings["EnableLogging"].Value = "true";
-            try
+            Settings.With("EnableLogging=true", () =>
             {
                 var result = Json("PostalCodeService.svc/US/postalcodevalidate", new[] { "62702", "99999", "62701", "6270", "62702" });
                 Assert.Equal(("62701,62702", "99999,6270", "62702"), ((string)result["PostalCodeList"], (string)result["PostalCodeListBad"], (string)result["PostalCodeListDuplicate"]));
-            }
-            finally
-            {
-                settings["EnableLogging"].Value = "false";
-            }
+            });
             var log = File.ReadAllLines(Path.Combine("/tmp/geography-tests/Logs", $"ZipCodeValidationLog_{DateTime.Now:yyyyMM}.csv"));
             Assert.Contains(log, l => l.Contains("\"Build: 2406.1, Database Date: 06/15/2024\",\"62702,99999,62701,6270,62702\",\"99999,6270\",\"62702\",\"62701,62702\""));
         }

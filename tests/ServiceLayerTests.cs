@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Net;
+using System.Runtime.Serialization;
 using System.ServiceModel;
 using System.ServiceModel.Web;
 using CYNONOR.Data.EntityFramework.UnitOfWork;
@@ -51,7 +52,7 @@ namespace Geography.Tests
         [Fact]
         public void A_call_with_an_active_app_code_runs_and_writes_its_service_log_row_and_custom_log()
         {
-            var (status, body) = Get("echo/hello", ActiveCode.ToString().ToUpper());
+            var (status, body) = Call("echo/hello", ActiveCode.ToString().ToUpper());
 
             Assert.Equal(HttpStatusCode.OK, status);
             Assert.Contains("hello!", body);
@@ -70,7 +71,7 @@ namespace Geography.Tests
             appCode = appCode == "inactive" ? InactiveCode.ToString() : appCode == "unknown" ? Guid.NewGuid().ToString() : appCode;
             EchoCommand.Runs = 0;
 
-            var (status, _) = Get("echo/hello", appCode);
+            var (status, _) = Call("echo/hello", appCode);
 
             Assert.Equal(HttpStatusCode.Unauthorized, status);
             Assert.Equal(0, EchoCommand.Runs);
@@ -78,9 +79,22 @@ namespace Geography.Tests
         }
 
         [Fact]
+        public void A_body_without_a_required_member_is_refused_with_400_and_runs_nothing()
+        {
+            EchoCommand.Runs = 0;
+
+            var (status, _) = Call("echo", ActiveCode.ToString(), "{}");
+
+            Assert.Equal(HttpStatusCode.BadRequest, status);
+            Assert.Equal(0, EchoCommand.Runs);
+            Assert.Empty(_data.Rows.OfType<ServiceLog>());
+            Assert.Equal(HttpStatusCode.OK, Call("echo", ActiveCode.ToString(), "{\"Text\":\"hi\"}").Item1);
+        }
+
+        [Fact]
         public void A_refused_command_returns_its_message_with_400_and_is_reported()
         {
-            var (status, body) = Get("echo/refuse", ActiveCode.ToString());
+            var (status, body) = Call("echo/refuse", ActiveCode.ToString());
 
             Assert.Equal(HttpStatusCode.BadRequest, status);
             Assert.Contains("The String cannot be processed.", body);
@@ -90,7 +104,7 @@ namespace Geography.Tests
         [Fact]
         public void Any_other_exception_returns_500_without_its_message()
         {
-            var (status, body) = Get("echo/crash", ActiveCode.ToString());
+            var (status, body) = Call("echo/crash", ActiveCode.ToString());
 
             Assert.Equal(HttpStatusCode.InternalServerError, status);
             Assert.DoesNotContain("secret", body);
@@ -110,15 +124,16 @@ namespace Geography.Tests
             Assert.ThrowsAny<Exception>(() => JsonWebTokenManager.Decode(token.Substring(0, token.Length - 2) + "xx"));
         }
 
-        (HttpStatusCode, string) Get(string path, string appCode)
+        (HttpStatusCode, string) Call(string path, string appCode, string body = null)
         {
             using (var client = new WebClient())
             {
                 client.Headers[HttpRequestHeader.UserAgent] = "test-agent";
                 if (appCode != null) client.Headers["appcode"] = appCode;
+                client.Headers[HttpRequestHeader.ContentType] = "application/json";
                 try
                 {
-                    return (HttpStatusCode.OK, client.DownloadString(_url + path));
+                    return (HttpStatusCode.OK, body == null ? client.DownloadString(_url + path) : client.UploadString(_url + path, body));
                 }
                 catch (WebException ex) when (ex.Response is HttpWebResponse response)
                 {
@@ -141,6 +156,16 @@ namespace Geography.Tests
         {
             [OperationContract, WebGet(UriTemplate = "echo/{text}")]
             string Echo(string text);
+
+            [OperationContract, WebInvoke(UriTemplate = "echo", RequestFormat = WebMessageFormat.Json)]
+            string EchoBody(EchoRequest request);
+        }
+
+        [DataContract]
+        public class EchoRequest
+        {
+            [DataMember(IsRequired = true)]
+            public string Text { get; set; }
         }
 
         [ServiceID(99), AppCodeCheck]
@@ -151,6 +176,8 @@ namespace Geography.Tests
 
             [CustomLogger(typeof(EchoLogger))]
             public string Echo(string text) => _processor.Process<string, string>(text);
+
+            public string EchoBody(EchoRequest request) => _processor.Process<string, string>(request.Text);
         }
 
         public class EchoCommand : ICommand<string, string>

@@ -3,6 +3,7 @@ using System.Linq;
 using System.Net;
 using System.Reflection;
 using System.ServiceModel;
+using System.ServiceModel.Channels;
 using System.ServiceModel.Description;
 using System.ServiceModel.Dispatcher;
 using System.ServiceModel.Web;
@@ -17,6 +18,7 @@ namespace CYNONOR.Services.WCF
     /// <summary>
     /// Runs each operation of a service the way its attributes ask: the app-code check first
     /// (AppCodeCheckAttribute), then the operation, then its Log.Service row (ServiceIDAttribute).
+    /// A request that the formatter cannot read is answered with 400 and runs nothing.
     /// An exception is reported through ILoggingService and answered with 400 and its message for a
     /// ClientException, 500 for anything else.
     /// </summary>
@@ -25,6 +27,7 @@ namespace CYNONOR.Services.WCF
         private readonly IOperationInvoker _inner;
         private readonly string _operationName;
         private readonly MethodInfo _serviceMethod;
+        private const string UnreadableRequest = "UnreadableRequest";
 
         public bool CheckAppCode { get; set; }
         public int? ServiceID { get; set; }
@@ -48,6 +51,8 @@ namespace CYNONOR.Services.WCF
                 {
                     invoker = new ServiceOperationInvoker(operation.Invoker, operation.Name, ServiceMethod(Service, operation.Name));
                     operation.Invoker = invoker;
+                    // The web behavior sets the formatter after the service's behaviors.
+                    operation.Parent.ChannelDispatcher.Opening += (sender, e) => operation.Formatter = new RequestFormatter(operation.Formatter);
                 }
                 configure(invoker);
             }
@@ -60,6 +65,10 @@ namespace CYNONOR.Services.WCF
             var timer = System.Diagnostics.Stopwatch.StartNew();
             try
             {
+                if (OperationContext.Current.IncomingMessageProperties.ContainsKey(UnreadableRequest))
+                {
+                    return Refuse(HttpStatusCode.BadRequest, "The request could not be read.", out outputs);
+                }
                 if (CheckAppCode)
                 {
                     applicationID = AppCodeCheckAttribute.FindApplicationID();
@@ -111,6 +120,34 @@ namespace CYNONOR.Services.WCF
                 .First(o => o.Name == OperationName).SyncMethod;
             var map = Service.ServiceType.GetInterfaceMap(contractMethod.DeclaringType);
             return map.TargetMethods[Array.IndexOf(map.InterfaceMethods, contractMethod)];
+        }
+
+        /// <summary>
+        /// Marks a request that the operation's formatter cannot read (a malformed body, a missing
+        /// required member), which Mono's host would otherwise answer with 200 and nothing.
+        /// </summary>
+        private class RequestFormatter : IDispatchMessageFormatter
+        {
+            private readonly IDispatchMessageFormatter _inner;
+
+            public RequestFormatter(IDispatchMessageFormatter Inner)
+            {
+                _inner = Inner;
+            }
+
+            public void DeserializeRequest(Message message, object[] parameters)
+            {
+                try
+                {
+                    _inner.DeserializeRequest(message, parameters);
+                }
+                catch (Exception error)
+                {
+                    OperationContext.Current.IncomingMessageProperties[UnreadableRequest] = error;
+                }
+            }
+
+            public Message SerializeReply(MessageVersion messageVersion, object[] parameters, object result) => _inner.SerializeReply(messageVersion, parameters, result);
         }
 
         public object[] AllocateInputs() => _inner.AllocateInputs();
