@@ -29,7 +29,7 @@ namespace Geography.Tests
 
         public void Dispose() => _hosts.ForEach(h => h.Close());
 
-        static (HttpStatusCode Status, string Body) Call(string path, object body = null)
+        internal static (HttpStatusCode Status, string Body) Call(string path, object body = null)
         {
             using (var client = new WebClient())
             {
@@ -47,9 +47,9 @@ namespace Geography.Tests
             }
         }
 
-        static JToken Json(string path, object body) => JToken.Parse(Call(path, body).Body);
+        internal static JToken Json(string path, object body) => JToken.Parse(Call(path, body).Body);
 
-        static object Address(string street, string zip, string country = "US") =>
+        internal static object Address(string street, string zip, string country = "US") =>
             new { StreetAddress = street, City = "Springfield", StateProvince = "IL", PostalCode = zip, CountryCode = country };
 
         [Fact]

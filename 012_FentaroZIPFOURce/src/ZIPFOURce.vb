@@ -337,14 +337,14 @@ Imports Microsoft.Win32
     Private Declare Function CloseZIPFOURceStdCall Lib "ZIPFOURce.dll" Alias "CloseZIPFOURceStdCall" () As Integer
     Private Declare Function GetZIPFOURceStatusStdCall Lib "ZIPFOURce.dll" Alias "GetZIPFOURceStatusStdCall" (ByRef EncoderStatus As TEncoderStatus) As Integer
     ''' <summary>
-    ''' Pointer parameters in these entry points are 32-bit Integers, so callers pass
-    ''' IntPtr.ToInt32, which throws OverflowException for an address outside the Int32 range.
+    ''' Pointer parameters in these entry points are IntPtr, so callers pass the pointer itself at
+    ''' the process's pointer size. GenerateReportsStdCall, called nowhere, keeps Integer parameters.
     ''' </summary>
     Friend Declare Function GenerateReportsStdCall Lib "ZIPFOURce.dll" Alias "GenerateReportsStdCall" (ByVal ListNamePointer As Integer, ByVal ListInformationPointer As Integer) As Integer
-    Private Declare Function StartListStdCall Lib "ZIPFOURce.dll" Alias "StartListStdCall" (ByVal ListNamePointer As Integer, ByVal OptionsPointer As Integer) As Integer
-    Private Declare Function ResetListCountsStdCall Lib "ZIPFOURce.dll" Alias "ResetListCountsStdCall" (ByVal ListNamePointer As Integer) As Integer
-    Private Declare Function ListsStdCall Lib "ZIPFOURce.dll" Alias "ListsStdCall" (ByVal ListNamesPointer As Integer, ByRef ListNamesSize As Integer, ByRef ListNamesCount As Integer) As Integer
-    Private Declare Function LastErrorStdCall Lib "ZIPFOURce.dll" Alias "LastErrorStdCall" (ByVal ErrorMessagePointer As Integer, ByRef Length As Integer) As Integer
+    Private Declare Function StartListStdCall Lib "ZIPFOURce.dll" Alias "StartListStdCall" (ByVal ListNamePointer As IntPtr, ByVal OptionsPointer As IntPtr) As Integer
+    Private Declare Function ResetListCountsStdCall Lib "ZIPFOURce.dll" Alias "ResetListCountsStdCall" (ByVal ListNamePointer As IntPtr) As Integer
+    Private Declare Function ListsStdCall Lib "ZIPFOURce.dll" Alias "ListsStdCall" (ByVal ListNamesPointer As IntPtr, ByRef ListNamesSize As Integer, ByRef ListNamesCount As Integer) As Integer
+    Private Declare Function LastErrorStdCall Lib "ZIPFOURce.dll" Alias "LastErrorStdCall" (ByVal ErrorMessagePointer As IntPtr, ByRef Length As Integer) As Integer
     Private Declare Auto Function LoadLibrary Lib "kernel32.dll" (ByVal lpFileName As String) As IntPtr
     ''' <summary>
     ''' Returns a null handle on failure. The reason is read through Marshal.GetLastWin32Error,
@@ -562,7 +562,7 @@ Imports Microsoft.Win32
         Dim ListNameStr As String = listName.PadRight(50 + 1, CChar(vbNullChar))
         Try
             ListNamePointer = Marshal.StringToHGlobalAnsi(ListNameStr)
-            Result = ResetListCountsStdCall(ListNamePointer.ToInt32)
+            Result = ResetListCountsStdCall(ListNamePointer)
             GetZIPFOURceLastError()
         Catch ex As Exception
             Throw ex
@@ -625,7 +625,7 @@ Imports Microsoft.Win32
             ' StructureToPtr writes the whole structure into this block.
             ListOptionsPointer = Marshal.AllocHGlobal(107)
             Marshal.StructureToPtr(_MoveComplyStartListOptions, ListOptionsPointer, True)
-            Result = StartListStdCall(ListNamePointer.ToInt32, ListOptionsPointer.ToInt32)
+            Result = StartListStdCall(ListNamePointer, ListOptionsPointer)
             ' Captured while the DLL still holds the error, so it can be placed in the exceptions
             ' for code 19 and for unknown codes.
             SER = GetZIPFOURceLastError()
@@ -700,10 +700,10 @@ Imports Microsoft.Win32
         ' Starting at zero makes the Finally a no-op if allocation never happened.
         ListsPointer = New IntPtr(0)
         Try
-            ListsStdCall(0, SizeListsStr, CountListsStr)
+            ListsStdCall(IntPtr.Zero, SizeListsStr, CountListsStr)
             ListsStr = "".PadRight(SizeListsStr + 1, Z)
             ListsPointer = Marshal.StringToHGlobalAnsi(ListsStr)
-            ListsStdCall(ListsPointer.ToInt32, SizeListsStr, CountListsStr)
+            ListsStdCall(ListsPointer, SizeListsStr, CountListsStr)
             ListsStr = Marshal.PtrToStringAnsi(ListsPointer)
             ' Dropping the final CR LF keeps Split from adding an empty last entry. With no lists
             ' the result is a one-element array holding an empty string.
@@ -728,7 +728,7 @@ Imports Microsoft.Win32
         Dim Length As Integer = ErrorMessage.Length
         Try
             ErrorMessagePointer = Marshal.StringToHGlobalAnsi(ErrorMessage)
-            LastErrorStdCall(ErrorMessagePointer.ToInt32, Length)
+            LastErrorStdCall(ErrorMessagePointer, Length)
             ErrorMessage = Marshal.PtrToStringAnsi(ErrorMessagePointer)
         Catch
             ErrorMessage = "Error Getting Last ZIPFOURce Error"

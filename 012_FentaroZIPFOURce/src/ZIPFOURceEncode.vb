@@ -22,7 +22,8 @@ Public Class ZIPFOURceEncode
     Public Const MAXMSGLEN As Integer = 60
 
     ''' <summary>
-    ''' Bytes allocated for the TEncodingInformation block in Encode.
+    ''' Marshalled size of TEncodingInformation in a 32-bit process. Encode allocates the block at
+    ''' this size or at the structure's marshalled size, whichever is larger.
     ''' </summary>
     Public Const ENCODESIZE As Integer = 1982
     Public Const AREACODELEN As Integer = 3
@@ -255,9 +256,9 @@ Public Class ZIPFOURceEncode
 
     ''' <summary>
     ''' The full record exchanged with EncodeAddressStdCall, packed with no padding. IntPtr fields
-    ''' take the process pointer size, so Marshal.SizeOf of this structure depends on bitness and
-    ''' must fit in ENCODESIZE. The Reserved arrays keep later fields at their native offsets, so
-    ''' their SizeConst values must not change.
+    ''' take the process pointer size, so Marshal.SizeOf of this structure depends on bitness: 1982
+    ''' bytes (ENCODESIZE) in a 32-bit process, 2158 in a 64-bit one. The Reserved arrays keep
+    ''' later fields at their native offsets, so their SizeConst values must not change.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, pack:=1)>
     Private Structure TEncodingInformation
@@ -697,11 +698,11 @@ Public Class ZIPFOURceEncode
     End Function
 
     ''' <summary>
-    ''' Takes the address of the unmanaged TEncodingInformation block as a 32-bit Integer and
+    ''' Takes the address of the unmanaged TEncodingInformation block and
     ''' returns the status number that SetStatusAndRaiseException interprets.
     ''' </summary>
     <DllImport("ZIPFOURce.dll", EntryPoint:="EncodeAddressStdCall", CharSet:=CharSet.Ansi, SetLastError:=True, CallingConvention:=CallingConvention.StdCall)>
-    Private Shared Function EncodeAddressStdCall(ByVal Pointer As Integer) As Integer
+    Private Shared Function EncodeAddressStdCall(ByVal Pointer As IntPtr) As Integer
     End Function
 
 #End Region 'Dll Imports
@@ -1378,8 +1379,8 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property EncodingInformationSize() As Integer
         Get
-            ' This is the number of bytes the marshaller writes for the structure, and it must not
-            ' exceed ENCODESIZE (1982).
+            ' This is the number of bytes the marshaller writes for the structure, and the size
+            ' of the block that Encode allocates when it exceeds ENCODESIZE (1982).
             Dim temp As Integer = Marshal.SizeOf(_EncodingInformation)
             Return temp
         End Get
@@ -1897,17 +1898,14 @@ Public Class ZIPFOURceEncode
                 .NcoaLinkQuerySuffixNameSize = MAXADDRLEN + 1
             End With
 
-            ' ENCODESIZE must be at least Marshal.SizeOf(TEncodingInformation), the value
-            ' EncodingInformationSize reports. StructureToPtr writes that many bytes into this
-            ' block, and the engine reads the same layout back from it.
-            lngTempMemBlockEncodeInfoPtr = Marshal.AllocHGlobal(ENCODESIZE)
+            ' StructureToPtr writes Marshal.SizeOf(TEncodingInformation) bytes into this block, the
+            ' value EncodingInformationSize reports, and the engine reads the same layout back from
+            ' it, so the block is never smaller than that.
+            lngTempMemBlockEncodeInfoPtr = Marshal.AllocHGlobal(Math.Max(ENCODESIZE, Marshal.SizeOf(_EncodingInformation)))
 
             Marshal.StructureToPtr(_EncodingInformation, lngTempMemBlockEncodeInfoPtr, True)
 
-            ' The block address is passed as a 32-bit Integer. ToInt32 throws OverflowException
-            ' when the address does not fit in 32 bits, so this call needs a process whose
-            ' addresses fit.
-            _StatusCode = EncodeAddressStdCall(lngTempMemBlockEncodeInfoPtr.ToInt32())
+            _StatusCode = EncodeAddressStdCall(lngTempMemBlockEncodeInfoPtr)
 
             ' A True result throws before any output is copied back, so every Out, Raw and code
             ' field keeps its value from Clear or from the previous record. StatusCode and
