@@ -37,8 +37,8 @@ insert into dbo.us_zipcode (zipcode, city, state, latitude, longitude, statuscod
     ('53703', 'Madison', 'WI', 43.077260, -89.383160, '5', true),
     ('53704', 'Madison', 'WI', 43.120270, -89.352080, '5', false);
 
--- Status codes starting 9, 7, 4E, BE and RE give the ZIP+4's point (the ZIP's center for ZIP+4
--- 0000), 5 the ZIP's center, and any other no point.
+-- Status codes starting 9, 7, 4E, BE and RE, and R, give the ZIP+4's point (the ZIP's center for
+-- ZIP+4 0000; a postal code point for R), 5 the ZIP's center, and any other no point.
 insert into dbo.us_zipcode_zip4_final (zipcode, zip4, latitude, longitude, statuscode) values
     ('62701', '1234', 39.801150, -89.650110, '9'),
     ('62701', '0000', 39.800130, -89.649270, '9'),
@@ -47,7 +47,8 @@ insert into dbo.us_zipcode_zip4_final (zipcode, zip4, latitude, longitude, statu
     ('60601', '5003', 41.885310, -87.621730, '5'),
     ('60601', '5004', 41.885900, -87.623010, '2'),
     ('53703', '3000', 43.074650, -89.384230, 'BE'),
-    ('53703', '3001', 43.075110, -89.381950, 'RE');
+    ('53703', '3001', 43.075110, -89.381950, 'RE'),
+    ('53703', '3002', 43.076020, -89.382870, 'R');
 comment on table dbo.us_zipcode_zip4_final is '{"version": "2024.06"}';
 
 insert into dbo.ca_postalcode (postalcode, postalcodeextended, city, province, latitude, longitude) values

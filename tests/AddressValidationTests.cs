@@ -103,6 +103,20 @@ namespace Geography.Tests
             Assert.Equal(new[] { area, prefix, suffix, extension }, new[] { phone.AreaCode, phone.Prefix, phone.Suffix, phone.Extension });
             Assert.Equal(formatted, phone.FormattedPhone);
         }
+
+        [Fact]
+        public void Phone_without_digits_is_invalid_and_formatted_as_given()
+        {
+            var phone = new Phone("unknown", "62701", false);
+
+            Assert.Equal((false, "unknown"), (phone.IsValid, phone.FormattedPhone));
+        }
+
+        [Fact]
+        public void With_logging_a_provider_without_a_geocoder_gives_no_geocoder()
+        {
+            Settings.With("EnableLogging=true", () => Assert.Null(new AddressProcessorFactory().GeocoderGet(ResultProvider.DOTS)));
+        }
     }
 
     /// <summary>A validator that answers every address with the same result.</summary>

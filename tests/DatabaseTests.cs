@@ -56,6 +56,7 @@ namespace Geography.Tests
         [Theory]
         [InlineData("62701", "\"1234\"", "{\"LatLongSource\":\"A\",\"Latitude\":39.801150,\"Longitude\":-89.650110}")]
         [InlineData("60601", "\"5003\"", "{\"LatLongSource\":\"P\",\"Latitude\":41.885310,\"Longitude\":-87.621730}")]
+        [InlineData("53703", "\"3002\"", "{\"LatLongSource\":\"P\",\"Latitude\":43.076020,\"Longitude\":-89.382870}")]
         [InlineData("62701", "null", "{\"LatLongSource\":\"P\",\"Latitude\":39.800130,\"Longitude\":-89.649270}")]
         [InlineData("60602", "null", "{\"LatLongSource\":\"N\",\"Latitude\":0,\"Longitude\":0}")]
         [InlineData("99999", "null", "{\"LatLongSource\":\"N\",\"Latitude\":0,\"Longitude\":0}")]

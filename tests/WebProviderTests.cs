@@ -62,6 +62,17 @@ namespace Geography.Tests
         }
 
         [Fact]
+        public void MapPoint_validates_a_USA_address_it_has_just_geocoded_with_its_address_fields()
+        {
+            var factory = new AddressProcessorFactory();
+            var address = new AddressCleansed { StreetAddress = "1 Microsoft Way", City = "Redmond", StateProvince = "WA", PostalCode = "98052", CountryCode = "USA" };
+
+            Assert.True(factory.GeocoderGet(ResultProvider.MapPointWebService).Geocode(address).IsValid);
+            var validated = factory.ValidatorGet(ResultProvider.MapPointWebService).Validate(address);
+            Assert.Equal((true, "1 Microsoft Way", "98052", "6399"), (validated.IsValid, validated.Address.StreetAddress, validated.Address.PostalCode, validated.Address.PostalCodeExtended));
+        }
+
+        [Fact]
         public void DOTS_validates_a_Canadian_address_and_counts_it_and_gives_its_error_for_an_unknown_one()
         {
             var before = MonthCount();

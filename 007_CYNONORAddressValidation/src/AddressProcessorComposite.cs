@@ -224,8 +224,8 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     public AddressCleanseResult ValidateAndGeocode(IAddress Address, ResultProvider Validator, ResultProvider Geocoder)
     {
         AddressCleanseResult Result = new AddressCleanseResult();
-        // Builds fresh processors for each call instead of reusing the loaded lists; Composite
-        // here builds a new composite that reads config again.
+        // Builds fresh processors for each call instead of reusing the loaded lists, and disposes
+        // them before returning; Composite here builds a new composite that reads config again.
         IAddressValidator validator = _addressProcessorFactory.ValidatorGet(Validator);
         AddressProcessResult validate_result;
         IAddressGeocoder geocoder = _addressProcessorFactory.GeocoderGet(Geocoder);
@@ -260,6 +260,8 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
             Result.GeocodedBy = geocode_result.ResultProvider;
             Result.IsGeocoded = true;
         }
+        validator.Dispose();
+        geocoder.Dispose();
         return Result;
     }
 

@@ -56,7 +56,8 @@ public class AddressProcessorFactory : IAddressProcessorFactory
         }
 
         // We don't want to log whenever we are creating composite, because its contained processors are already logged
-        if (ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        // A provider with no validator gives null, unwrapped.
+        if (validator != null && ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
         {
             validator = new LoggingAddressValidator(validator);
         }
@@ -87,7 +88,7 @@ public class AddressProcessorFactory : IAddressProcessorFactory
     /// <returns>An IAddressGeocoder object designed just for geocoding</returns>
     public IAddressGeocoder GeocoderGet(ResultProvider ValidatorType)
     {
-        // DC has no geocoder, so it falls through to null here.
+        // DOTS has no geocoder, so it falls through to null here, with or without logging.
         IAddressGeocoder geocoder = null;
 
         switch (ValidatorType)
@@ -116,7 +117,7 @@ public class AddressProcessorFactory : IAddressProcessorFactory
         }
         
         // We don't want to log whenever we are creating composite, because its contained processors are already logged
-        if (ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        if (geocoder != null && ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
         {
             geocoder = new LoggingAddressGeocoder(geocoder);
         }

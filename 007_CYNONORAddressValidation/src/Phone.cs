@@ -155,8 +155,8 @@ public class Phone
             _suffix = string.Empty;
             _extension = string.Empty;
 
-            // The number is still marked valid when nothing matches, leaving every part empty.
-            _valid = true;
+            // Nothing matches, so FormattedPhone gives the original text.
+            _valid = false;
         }
     }
 
@@ -200,7 +200,8 @@ public class Phone
             }
             else
             {
-                // When validation fails, the parse fallback sets _valid back to true.
+                // When validation fails, the parse fallback sets _valid back to true if the digits
+                // parse.
                 ParsePhone(PhoneNumber);
             }
 

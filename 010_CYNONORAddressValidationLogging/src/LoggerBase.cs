@@ -72,6 +72,14 @@ namespace CYNONOR.AddressValidation.Logging
 			return logFile;
 		}
 
+		/// <summary>
+		/// A value for a quoted CSV field: its quotes are doubled, so that the row keeps its columns.
+		/// </summary>
+		protected static String CsvField( String Value )
+		{
+			return ( Value ?? String.Empty ).Replace( "\"", "\"\"" );
+		}
+
 		protected String GetIPAddress()
 		{
 			// Inside a WCF call the caller's remote address is used; outside one, the last IPv4

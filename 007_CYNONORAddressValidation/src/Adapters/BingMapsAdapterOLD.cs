@@ -64,8 +64,8 @@ namespace CYNONOR.AddressValidation.Adapters
             }
             else if (response.ResponseSummary.StatusCode == BMGeoService.ResponseStatusCode.Success)
             {
-                // This assumes Results is not null, though the check further down tests for null.
-                if (response.Results.Length > 0 && IsResultGood(response.Results[0]))
+                // A success can carry no result list.
+                if (response.Results != null && response.Results.Length > 0 && IsResultGood(response.Results[0]))
                 {
                     BMGeoService.Address r = response.Results[0].Address;
                     addressResult.IsValid = true;
@@ -84,13 +84,13 @@ namespace CYNONOR.AddressValidation.Adapters
                     string postalCode = r.PostalCode;
                     // The postal code is split at the first separator when it is past position 0.
                     // For example, "12345-6789" gives "12345" and "6789", and "K1A 0B1" gives
-                    // "K1A" and "0B1".
-                    if (Address.CountryCode == "US" && postalCode.IndexOf('-') > 0)
+                    // "K1A" and "0B1". A missing postal code stays null.
+                    if ((Address.CountryCode == "US" || Address.CountryCode == "USA") && postalCode?.IndexOf('-') > 0)
                     {
                         addressResult.Address.PostalCodeExtended = postalCode.Substring(postalCode.IndexOf('-') + 1);
                         addressResult.Address.PostalCode = postalCode.Substring(0, postalCode.IndexOf('-'));
                     }
-                    else if (Address.CountryCode == "CA" && postalCode.IndexOf(' ') > 0)
+                    else if (Address.CountryCode == "CA" && postalCode?.IndexOf(' ') > 0)
                     {
                         addressResult.Address.PostalCodeExtended = postalCode.Substring(postalCode.IndexOf(' ') + 1);
                         addressResult.Address.PostalCode = postalCode.Substring(0, postalCode.IndexOf(' '));
@@ -159,6 +159,7 @@ namespace CYNONOR.AddressValidation.Adapters
                     {
                         break;
                     }
+                    System.Threading.Thread.Sleep(retryDelayMilliSeconds);
                 }
             }
 

@@ -34,10 +34,10 @@ namespace CYNONOR.AddressValidation.Adapters
 
             key = AddressValidationConfig.GetSetting("BingMapsKey");
             url = AddressValidationConfig.GetSetting("BingMapsServiceUrl");
-            // Only the street line is escaped. Country, state, city and postal code go into the
-            // query unescaped.
-            url += String.Format(URL_TEMPLATE, Address.CountryCode, Address.StateProvince, Address.City,
-                Address.PostalCode, Uri.EscapeDataString(Address.StreetAddress), key);
+            // The address values are escaped; a missing country, state, city or postal code is sent
+            // empty.
+            url += String.Format(URL_TEMPLATE, Uri.EscapeDataString(Address.CountryCode ?? ""), Uri.EscapeDataString(Address.StateProvince ?? ""),
+                Uri.EscapeDataString(Address.City ?? ""), Uri.EscapeDataString(Address.PostalCode ?? ""), Uri.EscapeDataString(Address.StreetAddress), key);
 
             var json = _httpService.HttpGet(url);
             var response = JsonConvert.DeserializeObject<BingLocationResult>(json);
@@ -73,7 +73,7 @@ namespace CYNONOR.AddressValidation.Adapters
                         // "6399". A Canadian "K1A 0B1" becomes "K1A" and "0B1". Anything else is
                         // kept whole.
                         string zipCode = location.address.postalCode;
-                        if ((Address.CountryCode == "US") && (!String.IsNullOrEmpty(zipCode)) &&
+                        if ((Address.CountryCode == "US" || Address.CountryCode == "USA") && (!String.IsNullOrEmpty(zipCode)) &&
                             (zipCode.IndexOf('-') > 0))
                         {
                             result.Address.PostalCodeExtended = zipCode.Substring(zipCode.IndexOf('-') + 1);

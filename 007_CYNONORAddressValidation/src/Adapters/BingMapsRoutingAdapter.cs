@@ -27,10 +27,10 @@ namespace CYNONOR.AddressValidation.Adapters
             string url = Base.AddressValidationConfig.GetSetting("BingMapsRouteServiceUrl") + string.Format(URL_TEMPLATE, ROUTE_OPTIMIZE, ROUTE_UNITS, bingMapsKey);
 
             // Waypoints are numbered from 1 in the order they are listed, so for three points the
-            // query carries wp.1, wp.2 and wp.3.
+            // query carries wp.1, wp.2 and wp.3, with a decimal point whatever the culture.
             for (int i = 0; i < Request.WaypointList.Count; i++)
             {
-                url = url + string.Format("&wp.{0}={1},{2}", (i + 1), Request.WaypointList[i].Latitude, Request.WaypointList[i].Longitude);
+                url = url + string.Format(System.Globalization.CultureInfo.InvariantCulture, "&wp.{0}={1},{2}", (i + 1), Request.WaypointList[i].Latitude, Request.WaypointList[i].Longitude);
             }
 
             string results = _httpService.HttpGet(url);

@@ -63,7 +63,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
 			result.ResultProvider = ResultProvider.DOTS;
 
-			// A new client is built for every address.
+			// A new client is built for every address, and closed (or aborted on an error) after it.
 			BasicHttpBinding binding = new BasicHttpBinding();
 			EndpointAddress endpoint = new EndpointAddress(new Uri(AddressValidationConfig.GetSetting("DOTSServiceUrl"), UriKind.Absolute));
 			CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient DOTS = new CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient(binding, endpoint);
@@ -105,10 +105,11 @@ namespace CYNONOR.AddressValidation.Adapters
 					result.ResultCode = response.Error.Number;
 					result.ResultDescription = response.Error.Desc;
 				}
-
+				DOTS.Close();
 			}
 			catch(Exception er)
 			{
+				DOTS.Abort();
 				throw new ApplicationException("Error validating address with DOTS Web Service: " + er.ToString(), er);
 			}
 

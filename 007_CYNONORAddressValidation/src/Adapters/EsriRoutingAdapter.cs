@@ -21,9 +21,8 @@ namespace CYNONOR.AddressValidation.Adapters
         public RouteResult CalculateRoute(RouteRequest Request)
         {
             RouteResult result = new RouteResult();
-            // The client is built from its default configuration. CreateRouteService, which reads
-            // EsriNARouteUrl, is not called here.
-            NAServerPortClient client = new NAServerPortClient();
+            // The client's address is the EsriNARouteUrl setting.
+            NAServerPortClient client = CreateRouteService();
             
             NAServerSolverParams solverParams = client.GetSolverParameters("Route");
             solverParams.ReturnMap = false;

@@ -124,8 +124,8 @@ namespace CYNONOR.AddressValidation.Adapters
                     else if (((HttpWebResponse)webResponse).ContentEncoding.ToLower().Contains("deflate"))
                         resultStream = new DeflateStream(resultStream, CompressionMode.Decompress);
 
-                    // Encoding.Default is the system ANSI code page, not UTF-8.
-                    using (StreamReader reader = new StreamReader(resultStream, Encoding.Default))
+                    // The geocode JSON is UTF-8.
+                    using (StreamReader reader = new StreamReader(resultStream, Encoding.UTF8))
                     {
                         result = reader.ReadToEnd();
                     }

@@ -89,8 +89,8 @@ namespace CYNONOR.AddressValidation.Adapters
 		private AddressProcessResult ValidateAndGeocode(IAddress Address, ResultType ResultType)
 		{
 			// The parts are joined with no separator, so different splits of the same text share
-			// one key, and validate and geocode calls for one address share one entry.
-			var cachedKey = "MapPoint" + Address.StreetAddress + Address.City + Address.StateProvince + Address.PostalCode + Address.PostalCodeExtended + Address.CountryCode;
+			// one key; validate and geocode calls keep an entry each.
+			var cachedKey = "MapPoint" + ResultType + Address.StreetAddress + Address.City + Address.StateProvince + Address.PostalCode + Address.PostalCodeExtended + Address.CountryCode;
 			cachedKey = cachedKey.ToLower();
 			var cachedResult = _cacheService.Get<AddressProcessResult>(cachedKey);
 			AddressProcessResult addressResult = null;
@@ -101,9 +101,6 @@ namespace CYNONOR.AddressValidation.Adapters
 				Address.StreetAddress = Address.StreetAddress ?? string.Empty;
 				Address.PostalCode = Address.PostalCode ?? string.Empty;
 				addressResult = AddressFind(Address, ResultType);
-				// The stored result keeps the ResultType of the first call; a geocode-only result
-				// cached first has no address fields, even when it is later returned for a
-				// validate call.
 				_cacheService.Add(cachedKey, addressResult, new TimeSpan(0, 5, 0));
 			}
 			else
@@ -242,7 +239,7 @@ namespace CYNONOR.AddressValidation.Adapters
 		private MapPointWS.FindResults MapPointAddressFind(IAddress Address)
 		{
 			var Results = new MapPointWS.FindResults();
-			MapPointWS.FindServiceSoap MapPoint;
+			MapPointWS.FindServiceSoap MapPoint = null;
 			MapPointWS.Address AddressInput;
 			MapPointWS.FindAddressSpecification FindAddressSpec;
 			string UserName = AddressValidationConfig.GetSetting("MapPointUserName");
@@ -267,9 +264,8 @@ namespace CYNONOR.AddressValidation.Adapters
 
 				var tmpCountryCode = Address.CountryCode;
 
-				// Only "US" selects the North America data source; "USA" passes CanValidate but is
-				// sent without one.
-				if (tmpCountryCode == "US")
+				// "US" and "USA", the codes that pass CanValidate, select the North America data source.
+				if (tmpCountryCode == "US" | tmpCountryCode == "USA")
 					FindAddressSpec.DataSourceName = "MapPoint.NA";
 
 				Results = MapPoint.FindAddress(FindAddressSpec);
@@ -279,6 +275,7 @@ namespace CYNONOR.AddressValidation.Adapters
 			{
 				// Any service failure, including bad credentials, is wrapped, so callers see an
 				// ApplicationException and no result is cached.
+				MapPoint?.Dispose();
 				throw new ApplicationException("Error validating address with MapPoint Web Service: " + ex.ToString(), ex);
 			}
 

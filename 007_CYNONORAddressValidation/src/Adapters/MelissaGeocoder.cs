@@ -94,7 +94,8 @@ namespace CYNONOR.AddressValidation.Adapters
 						defaultAddress.StatusCode.StartsWith("7") ||
 						defaultAddress.StatusCode.StartsWith("4E") ||
 						defaultAddress.StatusCode.StartsWith("BE") ||
-						defaultAddress.StatusCode.StartsWith("RE"))
+						defaultAddress.StatusCode.StartsWith("RE") ||
+						defaultAddress.StatusCode == "R")
 					{
 						result.IsValid = true;
 						result.LatLong.Latitude = defaultAddress.Latitude;
