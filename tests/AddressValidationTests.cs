@@ -40,7 +40,8 @@ namespace Geography.Tests
             var result = Compose(Input(),
                 Sub(ResultProvider.Google, ResultType.AddressValidation, true, "1 Google St"),
                 Sub(ResultProvider.BingMaps, ResultType.AddressValidation, true, "1 Bing St"),
-                Sub(ResultProvider.Google, ResultType.AddressValidation, true, "2 Google St"));
+                Sub(ResultProvider.Google, ResultType.AddressValidation, true, "2 Google St"),
+                Sub(ResultProvider.Melissa, ResultType.AddressValidation, true, "1 Melissa St")); // not in the order
 
             Assert.True(result.IsValid);
             Assert.Equal(ResultProvider.BingMaps, result.ResultProvider);

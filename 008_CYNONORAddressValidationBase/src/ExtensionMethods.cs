@@ -12,12 +12,14 @@ namespace CYNONOR.AddressValidation.Base
         {
             bool retVal = false;
 
-            // Any real provider beats None regardless of the list.
+            // Any real provider beats None regardless of the list; otherwise a provider missing from
+            // the list ranks below every listed one.
             if (CurrentProvider != ResultProvider.None && ResultProvider == ResultProvider.None)
             {
                 retVal = true;
             }
-            else if (ProviderOrder.IndexOf(CurrentProvider) < ProviderOrder.IndexOf(ResultProvider))
+            else if (ProviderOrder.Contains(CurrentProvider) &&
+                (!ProviderOrder.Contains(ResultProvider) || ProviderOrder.IndexOf(CurrentProvider) < ProviderOrder.IndexOf(ResultProvider)))
             {
                 retVal = true;
             }
