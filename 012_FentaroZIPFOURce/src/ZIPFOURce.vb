@@ -492,10 +492,11 @@ Imports Microsoft.Win32
     ''' <summary>
     ''' Order matters here. The message buffers must exist before the call so the DLL has somewhere
     ''' to write, and they are read back only when the status code is not an error. Each Open
-    ''' allocates 19 new unmanaged buffers; only Close frees them.
+    ''' frees the 19 unmanaged buffers of an earlier Open and allocates new ones; Close frees them.
     ''' </summary>
     Public Sub [Open](ByVal EncoderInformation As TEncoderInformation)
         _EncoderInformation = EncoderInformation
+        FreePointers()
         InitEncoderStatus()
         ' The structure is copied to the DLL and back, so flags, dates and versions are current
         ' afterwards. The message text stays in unmanaged memory until SetEncoderStatusResults
@@ -521,11 +522,14 @@ Imports Microsoft.Win32
         ' Must come before _EncoderStatus is reset, because resetting clears the pointers that
         ' identify the buffers.
         FreePointers()
-        Dim Result As IntPtr = FreeLibrary(_HResultZIPFOURce)
-        ' Assigning Nothing to a structure zeroes it, so the Boolean and numeric properties read
-        ' False or 0 after Close. The message properties keep their last text.
+        ' Only the first Close frees the library that the constructor loaded; a Close after a
+        ' later Open leaves it loaded for the calls that are bound to it.
+        Dim Result As IntPtr = If(_HResultZIPFOURce = IntPtr.Zero, New IntPtr(1), FreeLibrary(_HResultZIPFOURce))
+        _HResultZIPFOURce = IntPtr.Zero
+        ' The Boolean and numeric properties read False or 0 after Close, and the message sizes
+        ' stay MAXMSGLEN for the next Open. The message properties keep their last text.
         _EncoderInformation = Nothing
-        _EncoderStatus = Nothing
+        _EncoderStatus = New TEncoderStatus(0)
         ' FreeLibrary returns zero on failure; Err.LastDllError holds the Win32 code because
         ' Declare sets SetLastError.
         If Result.ToInt32 = 0 Then
@@ -739,29 +743,30 @@ Imports Microsoft.Win32
     End Function
     'Sets Encoder Status Pointers to actual External Unmanaged Memory to allow ZIP FOURce DLL to update status
     Private Sub InitEncoderStatus()
-        ' Each call allocates a fresh buffer per message, sized from the text currently held in
-        ' the matching field plus a terminator. That text is 60 nulls after construction and
-        ' afterwards whatever SetEncoderStatusResults last read back.
+        ' Each call allocates a fresh buffer per message from a template of MAXMSGLEN nulls, so
+        ' every buffer holds the MAXMSGLEN characters that the size fields announce, plus a
+        ' terminator, whatever text the last Open read back.
+        Dim Template As String = New String(vbNullChar, MAXMSGLEN)
         With _EncoderStatus
-            .ActiveMessage = Marshal.StringToHGlobalAnsi(_ActiveMessage)
-            .ZIP4OpenMessage = Marshal.StringToHGlobalAnsi(_ZIP4OpenMessage)
-            .ZIP4InstalledMessage = Marshal.StringToHGlobalAnsi(_ZIP4InstalledMessage)
-            .CountyNamesMessage = Marshal.StringToHGlobalAnsi(_CountyNamesMessage)
-            .ELOTOpenMessage = Marshal.StringToHGlobalAnsi(_ELOTOpenMessage)
-            .ELOTInstalledMessage = Marshal.StringToHGlobalAnsi(_ELOTInstalledMessage)
-            .LatLonOpenMessage = Marshal.StringToHGlobalAnsi(_LatLonOpenMessage)
-            .LatLonInstalledMessage = Marshal.StringToHGlobalAnsi(_LatLonInstalledMessage)
-            .CountryLookupMessage = Marshal.StringToHGlobalAnsi(_CountryLookupMessage)
-            .RDIMessage = Marshal.StringToHGlobalAnsi(_RDIMessage)
-            .AreaCodeLookupMessage = Marshal.StringToHGlobalAnsi(_AreaCodeLookupMessage)
-            .DPVOpenMessage = Marshal.StringToHGlobalAnsi(_DPVOpenMessage)
-            .DPVInstalledMessage = Marshal.StringToHGlobalAnsi(_DPVInstalledMessage)
-            .LACSLinkOpenMessage = Marshal.StringToHGlobalAnsi(_LACSLinkOpenMessage)
-            .LACSLinkInstalledMessage = Marshal.StringToHGlobalAnsi(_LACSLinkInstalledMessage)
-            .NcoaLinkOpenMessage = Marshal.StringToHGlobalAnsi(_NcoaLinkOpenMessage)
-            .NcoaLinkInstalledMessage = Marshal.StringToHGlobalAnsi(_NcoaLinkInstalledMessage)
-            .SuiteLinkOpenMessage = Marshal.StringToHGlobalAnsi(_SuiteLinkOpenMessage)
-            .SuiteLinkInstalledMessage = Marshal.StringToHGlobalAnsi(_SuiteLinkInstalledMessage)
+            .ActiveMessage = Marshal.StringToHGlobalAnsi(Template)
+            .ZIP4OpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .ZIP4InstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .CountyNamesMessage = Marshal.StringToHGlobalAnsi(Template)
+            .ELOTOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .ELOTInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .LatLonOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .LatLonInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .CountryLookupMessage = Marshal.StringToHGlobalAnsi(Template)
+            .RDIMessage = Marshal.StringToHGlobalAnsi(Template)
+            .AreaCodeLookupMessage = Marshal.StringToHGlobalAnsi(Template)
+            .DPVOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .DPVInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .LACSLinkOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .LACSLinkInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .NcoaLinkOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .NcoaLinkInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
+            .SuiteLinkOpenMessage = Marshal.StringToHGlobalAnsi(Template)
+            .SuiteLinkInstalledMessage = Marshal.StringToHGlobalAnsi(Template)
         End With
     End Sub
     ''' <summary>
@@ -995,7 +1000,11 @@ Imports Microsoft.Win32
     End Property
     ReadOnly Property AreaCodeLookupFileVersions As String
         Get
-            Return Text.Encoding.ASCII.GetString(_EncoderStatus.AreaCodeLookupFileVersions).Trim.Replace(vbNullChar, "")
+            Try
+                Return Text.Encoding.ASCII.GetString(_EncoderStatus.AreaCodeLookupFileVersions).Trim.Replace(vbNullChar, "")
+            Catch
+                Return ""
+            End Try
         End Get
     End Property
     ReadOnly Property AreaCodeLookupInstalled As Boolean

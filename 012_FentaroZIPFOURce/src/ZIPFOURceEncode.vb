@@ -1551,7 +1551,7 @@ Public Class ZIPFOURceEncode
     ''' Resets inputs, outputs and codes for the next record. It also resets
     ''' OptionUseSecondaryAddress to True and OptionReturnCounty and
     ''' OptionReturnParsedAddressInformation to False, so those options must be set again after
-    ''' every Clear. EncodingOptions, ReturnCode and DPVNSRC are left as they are.
+    ''' every Clear. EncodingOptions and ReturnCode are left as they are.
     ''' </summary>
     Public Sub Clear()
         ' Buffer strings are filled with NULs rather than left empty because Encode allocates each
@@ -1674,6 +1674,7 @@ Public Class ZIPFOURceEncode
         _DPVEnhancedCode = ""
         _DPVDrop = ""
         _OriginalDP = "".PadRight(2, ASCIINUL)
+        _DPVNSRC = Nothing
     End Sub
 
 
@@ -1743,7 +1744,9 @@ Public Class ZIPFOURceEncode
             IntPtrListName = Marshal.StringToHGlobalAnsi(_ListName)
 
             ' With the secondary line off, both secondary sizes are sent as 0, and no In or Answer
-            ' secondary buffer is allocated in this call.
+            ' secondary buffer is allocated in this call, so their pointers are sent as zero. The
+            ' raw secondary buffer is allocated before either branch stores its pointer.
+            IntPtrRawSecondaryAddressLine = Marshal.StringToHGlobalAnsi(_RawSecondaryAddressLine)
             If _OptionUseSecondaryAddress Then
                 IntPtrInSecondaryAddressLine = Marshal.StringToHGlobalAnsi(_InSecondaryAddressLine)
                 _EncodingInformation.InSecondaryAddressLine = IntPtrInSecondaryAddressLine
@@ -1753,6 +1756,7 @@ Public Class ZIPFOURceEncode
                 _EncodingInformation.SecondaryAddressLine = IntPtrRawSecondaryAddressLine
                 _EncodingInformation.SecondaryAddressLineSize = MAXADDRLEN + 1
             Else
+                _EncodingInformation.InSecondaryAddressLine = IntPtrInSecondaryAddressLine
                 _EncodingInformation.AnswerSecondaryAddressLine = IntPtrOutSecondaryAddressLine
                 _EncodingInformation.AnswerSecondaryAddressLineSize = 0
                 _EncodingInformation.SecondaryAddressLine = IntPtrRawSecondaryAddressLine
@@ -1797,7 +1801,6 @@ Public Class ZIPFOURceEncode
             IntPtrOutZIPCode = Marshal.StringToHGlobalAnsi(_OutZIPCode)
 
             IntPtrRawFirm = Marshal.StringToHGlobalAnsi(_RawFirm)
-            IntPtrRawSecondaryAddressLine = Marshal.StringToHGlobalAnsi(_RawSecondaryAddressLine)
             IntPtrRawAddressLine3 = Marshal.StringToHGlobalAnsi(_RawAddressLine3)
             IntPtrRawAddressLine2 = Marshal.StringToHGlobalAnsi(_RawAddressLine2)
             IntPtrRawAddressLine1 = Marshal.StringToHGlobalAnsi(_RawAddressLine1)
@@ -1927,36 +1930,34 @@ Public Class ZIPFOURceEncode
                 _OutAddressLine3 = Marshal.PtrToStringAnsi(IntPtrOutAddressLine3, MAXADDRLEN + 1)
                 _OutCity = Marshal.PtrToStringAnsi(IntPtrOutCity, MAXCITYLEN + 1)
                 _OutCityAbbreviation = Marshal.PtrToStringAnsi(IntPtrOutCityAbbreviation, MAXABCITYLEN + 1)
-                ' Country is read with the pointer and size taken from the returned structure, not
-                ' with the local pointer and MAXADDRLEN + 1.
-                _OutCountry = Marshal.PtrToStringAnsi(_EncodingInformation.AnswerCountry, _EncodingInformation.AnswerCountrySize)
+                _OutCountry = Marshal.PtrToStringAnsi(IntPtrOutCountry, MAXADDRLEN + 1)
                 If _OptionReturnCounty Then
                     _OutCountyName = Marshal.PtrToStringAnsi(IntPtrOutCountyName, MAXCITYLEN + 1)
-                    _RawCountyName = Marshal.PtrToStringAnsi(IntPtrRawCountyName, _EncodingInformation.CountyNameSize)
+                    _RawCountyName = Marshal.PtrToStringAnsi(IntPtrRawCountyName, MAXCITYLEN + 1)
                 End If
                 _OutFirm = Marshal.PtrToStringAnsi(IntPtrOutFirm, MAXADDRLEN + 1)
                 If _OptionUseSecondaryAddress Then
                     _OutSecondaryAddressLine = Marshal.PtrToStringAnsi(IntPtrOutSecondaryAddressLine, MAXADDRLEN + 1)
-                    _RawSecondaryAddressLine = Marshal.PtrToStringAnsi(IntPtrRawSecondaryAddressLine, _EncodingInformation.SecondaryAddressLineSize)
+                    _RawSecondaryAddressLine = Marshal.PtrToStringAnsi(IntPtrRawSecondaryAddressLine, MAXADDRLEN + 1)
                 End If
                 _OutState = Marshal.PtrToStringAnsi(IntPtrOutState, MAXSTLEN + 1)
                 _OutUrbanization = Marshal.PtrToStringAnsi(IntPtrOutUrbanization, MAXCITYLEN + 1)
                 _OutZIPCode = Marshal.PtrToStringAnsi(IntPtrOutZIPCode, MAXZIPLEN + 1)
-                ' The Raw buffers are read with the sizes found in the returned structure. After
-                ' the call, each Raw string is as long as the size the engine left there.
-                _RawFirm = Marshal.PtrToStringAnsi(IntPtrRawFirm, _EncodingInformation.FirmSize)
-                _RawAddressLine3 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine3, _EncodingInformation.AddressLine3Size)
-                _RawAddressLine2 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine2, _EncodingInformation.AddressLine2Size)
-                _RawAddressLine1 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine1, _EncodingInformation.AddressLine1Size)
-                _RawUrbanization = Marshal.PtrToStringAnsi(IntPtrRawUrbanization, _EncodingInformation.UrbanizationSize)
-                _RawCity = Marshal.PtrToStringAnsi(IntPtrRawCity, _EncodingInformation.CitySize)
+                ' The Raw buffers are read at the sizes declared for them, so that the next call
+                ' allocates each at full size again.
+                _RawFirm = Marshal.PtrToStringAnsi(IntPtrRawFirm, MAXADDRLEN + 1)
+                _RawAddressLine3 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine3, MAXADDRLEN + 1)
+                _RawAddressLine2 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine2, MAXADDRLEN + 1)
+                _RawAddressLine1 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine1, MAXADDRLEN + 1)
+                _RawUrbanization = Marshal.PtrToStringAnsi(IntPtrRawUrbanization, MAXCITYLEN + 1)
+                _RawCity = Marshal.PtrToStringAnsi(IntPtrRawCity, MAXCITYLEN + 1)
                 _RawCountry = Marshal.PtrToStringAnsi(IntptrRawCountry, _EncodingInformation.CountrySize)
-                _NcoaLinkQueryBusinessName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryBusinessName, _EncodingInformation.NcoaLinkQueryBusinessNameSize)
-                _NcoaLinkQueryPrefixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryPrefixName, _EncodingInformation.NcoaLinkQueryPrefixNameSize)
-                _NcoaLinkQueryFirstName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryFirstName, _EncodingInformation.NcoaLinkQueryFirstNameSize)
-                _NcoaLinkQueryMiddleName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryMiddleName, _EncodingInformation.NcoaLinkQueryMiddleNameSize)
-                _NcoaLinkQueryLastName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryLastName, _EncodingInformation.NcoaLinkQueryLastNameSize)
-                _NcoaLinkQuerySuffixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQuerySuffixName, _EncodingInformation.NcoaLinkQuerySuffixNameSize)
+                _NcoaLinkQueryBusinessName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryBusinessName, MAXADDRLEN + 1)
+                _NcoaLinkQueryPrefixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryPrefixName, MAXADDRLEN + 1)
+                _NcoaLinkQueryFirstName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryFirstName, MAXADDRLEN + 1)
+                _NcoaLinkQueryMiddleName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryMiddleName, MAXADDRLEN + 1)
+                _NcoaLinkQueryLastName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryLastName, MAXADDRLEN + 1)
+                _NcoaLinkQuerySuffixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQuerySuffixName, MAXADDRLEN + 1)
 
                 With _EncodingInformation
                     ' These arrays are copied as whole fields, so unused positions remain NUL
@@ -2013,8 +2014,8 @@ Public Class ZIPFOURceEncode
                     _DPVNDDSunIndicator = Chr(.DPVNDDSunIndicator)
 
                     ' Trim only removes whitespace. When the two bytes are blank, _DPVNSRC keeps
-                    ' the value it already had, since Clear does not reset it. Two digits such as
-                    ' "03" convert through their number to Collision.
+                    ' the value it already had, none after Clear. Two digits such as "03" convert
+                    ' through their number to Collision.
                     If System.Text.Encoding.ASCII.GetString(.DPVNSRC).Trim() <> "" Then
                         _DPVNSRC = CType(System.Text.Encoding.ASCII.GetString(.DPVNSRC), EDpvNsrc)
                     End If
