@@ -20,10 +20,10 @@ namespace CYNONOR.AddressValidation.Logging
 
 		public void Log( AddressProcessResult Result )
 		{
-			// Text fields are quoted; the provider and result type are written as their integer
-			// enum values.
+			// Text fields are quoted, their quotes doubled; the provider and result type are written
+			// as their integer enum values.
 			var line = String.Format( "{0},{1},\"{2}\",\"{3}\",\"{4}\",\"{5}\",\"{6}\",\"{7}\",\"{8}\",{9},{10},{11},\"{12}\"",
-				(int)Result.ResultProvider, (int)Result.ResultType, DateTime.Now, Result.Address.StreetAddress, Result.Address.City, Result.Address.StateProvince, Result.Address.PostalCode, Result.Address.PostalCodeExtended, Result.Address.CountryCode, Result.LatLong.Latitude, Result.LatLong.Longitude, Result.Address.IsValid, _ipAddress );
+				(int)Result.ResultProvider, (int)Result.ResultType, DateTime.Now, CsvField( Result.Address.StreetAddress ), CsvField( Result.Address.City ), CsvField( Result.Address.StateProvince ), CsvField( Result.Address.PostalCode ), CsvField( Result.Address.PostalCodeExtended ), CsvField( Result.Address.CountryCode ), Result.LatLong.Latitude, Result.LatLong.Longitude, Result.Address.IsValid, _ipAddress );
 
 			// The lock is static, so writes from every instance to the shared file are serialized.
 			lock( _lock )
@@ -37,8 +37,8 @@ namespace CYNONOR.AddressValidation.Logging
 
 		public AddressLogger()
 		{
-			// The path is resolved once per process and reused by every later instance.
-			if( String.IsNullOrEmpty( _logFile ) )
+			// The path is resolved once a month and reused by every later instance.
+			if( !IsThisMonths( _logFile ) )
 			{
 				_logFile = GetLogFile( "AddressValidationLog" );
 			}

@@ -73,6 +73,15 @@ namespace CYNONOR.AddressValidation.Logging
 		}
 
 		/// <summary>
+		/// True while the path is this month's log file, so that a path kept by a logger rolls over
+		/// with the month.
+		/// </summary>
+		protected static Boolean IsThisMonths( String LogFile )
+		{
+			return LogFile != null && LogFile.EndsWith( String.Format( "_{0:yyyyMM}.csv", DateTime.Now ) );
+		}
+
+		/// <summary>
 		/// A value for a quoted CSV field: its quotes are doubled, so that the row keeps its columns.
 		/// </summary>
 		protected static String CsvField( String Value )

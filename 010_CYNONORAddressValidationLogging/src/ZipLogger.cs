@@ -19,9 +19,10 @@ namespace CYNONOR.AddressValidation.Logging
 
 		public void Log( String Version, String InputZipCodes, String BadZipCodes, String DupeZipCodes, String GoodZipCodes )
 		{
-			// Every field is quoted, so comma-separated code lists stay inside a single column.
+			// Every field is quoted, its quotes doubled, so comma-separated code lists stay inside a
+			// single column.
 			var line = String.Format( "\"{0}\",\"{1}\",\"{2}\",\"{3}\",\"{4}\",\"{5}\",\"{6}\"",
-				DateTime.Now, Version, InputZipCodes, BadZipCodes, DupeZipCodes, GoodZipCodes, _ipAddress );
+				DateTime.Now, CsvField( Version ), CsvField( InputZipCodes ), CsvField( BadZipCodes ), CsvField( DupeZipCodes ), CsvField( GoodZipCodes ), _ipAddress );
 
 			lock( _lock )
 			{
@@ -34,8 +35,8 @@ namespace CYNONOR.AddressValidation.Logging
 
 		public ZipLogger()
 		{
-			// The path is resolved once per process and reused by every later instance.
-			if( String.IsNullOrEmpty( _logFile ) )
+			// The path is resolved once a month and reused by every later instance.
+			if( !IsThisMonths( _logFile ) )
 			{
 				_logFile = GetLogFile( "ZipCodeValidationLog" );
 			}

@@ -35,8 +35,8 @@ namespace CYNONOR.AddressValidation.Logging
 
         public BingMapsRetryLogger()
         {
-            // The file path is resolved once and then kept for the life of the process.
-            if (string.IsNullOrEmpty(_logFile))
+            // The file path is resolved once a month and kept until the month changes.
+            if (!IsThisMonths(_logFile))
             {
                 _logFile = GetLogFile("BingMapsRetryLog");
             }
