@@ -12,6 +12,7 @@ namespace CYNONOR.Logging.Elmah
     {
         private static System.Web.HttpApplication httpApplication;
         private static ErrorFilterConsole errorFilter;
+        private static readonly object initLock = new object();
 
         public void RaiseError(Exception Exception)
         {
@@ -23,9 +24,11 @@ namespace CYNONOR.Logging.Elmah
             }
             else
             {
-                // Setup runs once per process; concurrent first calls are not serialized here and
-                // may both run it.
-                if (httpApplication == null) InitNoContext();
+                // Setup runs once per process, under a lock, until it succeeds.
+                lock (initLock)
+                {
+                    if (httpApplication == null) InitNoContext();
+                }
                 ErrorSignal.Get(httpApplication).Raise(Exception);
             }
         }
@@ -33,18 +36,20 @@ namespace CYNONOR.Logging.Elmah
         private static void InitNoContext()
         {
             var elmahConfig = ConfigurationManager.GetSection("elmahModules") as ElmahModuleConfiguration;
-            httpApplication = new System.Web.HttpApplication();
+            var application = new System.Web.HttpApplication();
             errorFilter = new ErrorFilterConsole();
-            errorFilter.Init(httpApplication);
+            errorFilter.Init(application);
             // Throws if the "elmahModules" section is missing, since the cast then yields null.
             foreach (ElmahModuleElement moduleConfig in elmahConfig.Modules)
             {
                 var elmahModule = (System.Web.IHttpModule)Activator.CreateInstance(moduleConfig.Type);
-                elmahModule.Init(httpApplication);
+                elmahModule.Init(application);
                 // Each configured type must implement both IHttpModule and IExceptionFiltering, or
                 // these casts throw.
                 errorFilter.HookFiltering((IExceptionFiltering)elmahModule);
             }
+            // Kept only once every module is hooked, so a failed setup runs again on the next call.
+            httpApplication = application;
         }
 
         #region Private Classes
