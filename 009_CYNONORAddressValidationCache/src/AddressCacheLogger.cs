@@ -17,14 +17,13 @@ namespace CYNONOR.AddressValidation.Cache
         
         protected override void InitializeFile(StreamWriter Stream)
         {
-            // Header names two columns, but each row written by Log holds four: date, severity,
-            // message, exception.
-            Stream.WriteLine("Date,Message");
+            // One column for each of the four values that Log writes.
+            Stream.WriteLine("Date,Severity,Message,Exception");
         }
 
         public void Log(string Severity, string Message, string Exception)
         {
-            string MessageText = string.Format("\"{0}\",\"{1}\",\"{2}\",\"{3}\"", DateTime.Now, Severity, Message, Exception);
+            string MessageText = string.Format("\"{0}\",\"{1}\",\"{2}\",\"{3}\"", DateTime.Now, CsvField(Severity), CsvField(Message), CsvField(Exception));
 
             // The lock is static so instances never interleave writes; the file is reopened in
             // append mode per entry.
@@ -39,8 +38,8 @@ namespace CYNONOR.AddressValidation.Cache
 
         public AddressCacheLogger()
         {
-            // The file path is resolved once, by the first instance, and reused by all later ones.
-            if (string.IsNullOrEmpty(_logFile))
+            // The file path is resolved once a month, and reused by all later instances.
+            if (!IsThisMonths(_logFile))
             {
                 _logFile = GetLogFile("AddressCacheLog");
             }

@@ -8,9 +8,9 @@ namespace CYNONOR.AddressValidation.Cache
     {
         public static string GetKey(ResultProvider ResultProvider, IAddress Address)
         {
-            // Fields are joined with no separator and lowercased, so matching ignores case, and
-            // different field splits producing the same text share a key.
-            return (ResultProvider.ToString() + Address.StreetAddress + Address.City + Address.StateProvince + Address.PostalCode + Address.CountryCode).ToLower();
+            // Fields are joined with a separator and lowercased, so matching ignores case, and
+            // different field splits of the same text keep keys of their own.
+            return string.Join("|", ResultProvider, Address.StreetAddress, Address.City, Address.StateProvince, Address.PostalCode, Address.CountryCode).ToLower();
         }
     }
 }

@@ -88,9 +88,9 @@ namespace CYNONOR.AddressValidation.Adapters
 
 		private AddressProcessResult ValidateAndGeocode(IAddress Address, ResultType ResultType)
 		{
-			// The parts are joined with no separator, so different splits of the same text share
-			// one key; validate and geocode calls keep an entry each.
-			var cachedKey = "MapPoint" + ResultType + Address.StreetAddress + Address.City + Address.StateProvince + Address.PostalCode + Address.PostalCodeExtended + Address.CountryCode;
+			// The parts are joined with a separator, so different splits of the same text keep
+			// keys of their own; validate and geocode calls keep an entry each.
+			var cachedKey = string.Join("|", "MapPoint", ResultType, Address.StreetAddress, Address.City, Address.StateProvince, Address.PostalCode, Address.PostalCodeExtended, Address.CountryCode);
 			cachedKey = cachedKey.ToLower();
 			var cachedResult = _cacheService.Get<AddressProcessResult>(cachedKey);
 			AddressProcessResult addressResult = null;
