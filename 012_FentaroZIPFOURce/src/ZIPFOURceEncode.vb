@@ -1951,7 +1951,7 @@ Public Class ZIPFOURceEncode
                 _RawAddressLine1 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine1, MAXADDRLEN + 1)
                 _RawUrbanization = Marshal.PtrToStringAnsi(IntPtrRawUrbanization, MAXCITYLEN + 1)
                 _RawCity = Marshal.PtrToStringAnsi(IntPtrRawCity, MAXCITYLEN + 1)
-                _RawCountry = Marshal.PtrToStringAnsi(IntptrRawCountry, _EncodingInformation.CountrySize)
+                _RawCountry = Marshal.PtrToStringAnsi(IntptrRawCountry, MAXADDRLEN + 1)
                 _NcoaLinkQueryBusinessName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryBusinessName, MAXADDRLEN + 1)
                 _NcoaLinkQueryPrefixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryPrefixName, MAXADDRLEN + 1)
                 _NcoaLinkQueryFirstName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryFirstName, MAXADDRLEN + 1)
