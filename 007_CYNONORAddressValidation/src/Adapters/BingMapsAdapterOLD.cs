@@ -163,6 +163,9 @@ namespace CYNONOR.AddressValidation.Adapters
                 }
             }
 
+            // The client is closed, or aborted when a failed call left it faulted.
+            ICommunicationObject channel = (ICommunicationObject)client;
+            if (channel.State == CommunicationState.Faulted) channel.Abort(); else channel.Close();
             return response;
         }
 

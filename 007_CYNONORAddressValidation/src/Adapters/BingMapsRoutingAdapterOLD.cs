@@ -46,7 +46,18 @@ namespace CYNONOR.AddressValidation.Adapters
             }
             request.Waypoints = wayPoints.ToArray();
 
-            RouteResponse response = routeClient.CalculateRoute(request);
+            // The client is closed after the call, or aborted when the call fails.
+            RouteResponse response;
+            try
+            {
+                response = routeClient.CalculateRoute(request);
+                routeClient.Close();
+            }
+            catch
+            {
+                routeClient.Abort();
+                throw;
+            }
 
             if (response.ResponseSummary.StatusCode == ResponseStatusCode.Success)
             {

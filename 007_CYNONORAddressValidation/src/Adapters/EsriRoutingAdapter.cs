@@ -24,40 +24,50 @@ namespace CYNONOR.AddressValidation.Adapters
             // The client's address is the EsriNARouteUrl setting.
             NAServerPortClient client = CreateRouteService();
             
-            NAServerSolverParams solverParams = client.GetSolverParameters("Route");
-            solverParams.ReturnMap = false;
-
-            PropertySet[] propArry = new PropertySet[Request.WaypointList.Count];
-            for (int i = 0; i < Request.WaypointList.Count; i++ )
+            // The client is closed after the calls, or aborted when one of them fails.
+            try
             {
-                propArry[i] = new PropertySet();
-                propArry[i].PropertyArray = new PropertySetProperty[2];
-                // Stops are given as X = longitude and Y = latitude, in that order.
-                propArry[i].PropertyArray[0] = new PropertySetProperty() { 
-                    Key = "X", 
-                    Value = Convert.ToDouble(Request.WaypointList[i].Longitude)};
-                propArry[i].PropertyArray[1] = new PropertySetProperty()
-                    {
-                        Key = "Y",
-                        Value = Convert.ToDouble(Request.WaypointList[i].Latitude) 
-                    };
+                NAServerSolverParams solverParams = client.GetSolverParameters("Route");
+                solverParams.ReturnMap = false;
+
+                PropertySet[] propArry = new PropertySet[Request.WaypointList.Count];
+                for (int i = 0; i < Request.WaypointList.Count; i++ )
+                {
+                    propArry[i] = new PropertySet();
+                    propArry[i].PropertyArray = new PropertySetProperty[2];
+                    // Stops are given as X = longitude and Y = latitude, in that order.
+                    propArry[i].PropertyArray[0] = new PropertySetProperty() { 
+                        Key = "X", 
+                        Value = Convert.ToDouble(Request.WaypointList[i].Longitude)};
+                    propArry[i].PropertyArray[1] = new PropertySetProperty()
+                        {
+                            Key = "Y",
+                            Value = Convert.ToDouble(Request.WaypointList[i].Latitude) 
+                        };
+                }
+
+                NAServerPropertySets props = new NAServerPropertySets();
+                props.PropertySets = propArry;
+                (solverParams as NAServerRouteParams).Stops = props;
+
+                (solverParams as NAServerRouteParams).ReturnDirections = true;
+
+                var output= client.Solve(solverParams);
+                client.Close();
+                var routeResult = output as NAServerRouteResults;
+
+                // DriveTime is in minutes. For example, 12.5 × 60 gives 750 seconds.
+                result.TimeInSeconds = Convert.ToInt64(routeResult.Directions[0].Summary.DriveTime * 60);
+                // The length is copied unchanged, so it is in miles only if the service is set up to
+                // use miles.
+                result.DistanceInMiles = routeResult.Directions[0].Summary.CumulativeLength;
+                return result;
             }
-
-            NAServerPropertySets props = new NAServerPropertySets();
-            props.PropertySets = propArry;
-            (solverParams as NAServerRouteParams).Stops = props;
-
-            (solverParams as NAServerRouteParams).ReturnDirections = true;
-
-            var output= client.Solve(solverParams);
-            var routeResult = output as NAServerRouteResults;
-
-            // DriveTime is in minutes. For example, 12.5 × 60 gives 750 seconds.
-            result.TimeInSeconds = Convert.ToInt64(routeResult.Directions[0].Summary.DriveTime * 60);
-            // The length is copied unchanged, so it is in miles only if the service is set up to
-            // use miles.
-            result.DistanceInMiles = routeResult.Directions[0].Summary.CumulativeLength;
-            return result;
+            catch
+            {
+                client.Abort();
+                throw;
+            }
         }
     }
 }
