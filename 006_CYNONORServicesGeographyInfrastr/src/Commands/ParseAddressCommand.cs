@@ -24,8 +24,7 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
                 // The request address is first mapped to the provider's own parsed address type,
                 // because the parser takes that type as input.
                 AddressValidation.Base.ParsedAddress source = AutoMapper.Mapper.Map<AddressValidation.Base.ParsedAddress>(Address);
-               // The cast selects the parser overload that takes the address interface.
-               AutoMapper.Mapper.Map(provider.ParseAddress((IAddress) source), result);
+               AutoMapper.Mapper.Map(provider.ParseAddress(source), result);
             }
 
             return result;

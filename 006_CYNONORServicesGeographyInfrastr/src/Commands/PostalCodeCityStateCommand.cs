@@ -26,9 +26,7 @@ namespace CYNONOR.Services.Geography.Infrastructure.Commands
             // echoed fields, with city and state left unset.
             if (!String.IsNullOrWhiteSpace(Request.PostalCode))
             {
-                // The repository is used through its interface, so this call goes to the interface
-                // method.
-                AddressValidation.CityState location = ((AddressValidation.ICityStateRepository)new AddressValidation.CityStateRepository()).CityStateGet(Request.PostalCode);
+                AddressValidation.CityState location = new AddressValidation.CityStateRepository().CityStateGet(Request.PostalCode);
                 result.City = location.City;
                 result.State = location.State;
             }
