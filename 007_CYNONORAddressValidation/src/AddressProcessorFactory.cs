@@ -84,14 +84,14 @@ public class AddressProcessorFactory : IAddressProcessorFactory
     /// <summary>
     /// Return the geocoder object based on the config setting
     /// </summary>
-    /// <param name="ValidatorType">Type of the geocoder</param>
+    /// <param name="GeocoderType">Type of the geocoder</param>
     /// <returns>An IAddressGeocoder object designed just for geocoding</returns>
-    public IAddressGeocoder GeocoderGet(ResultProvider ValidatorType)
+    public IAddressGeocoder GeocoderGet(ResultProvider GeocoderType)
     {
         // DOTS has no geocoder, so it falls through to null here, with or without logging.
         IAddressGeocoder geocoder = null;
 
-        switch (ValidatorType)
+        switch (GeocoderType)
         {
             case ResultProvider.Melissa:
                 geocoder = new MelissaGeocoder();
@@ -117,7 +117,7 @@ public class AddressProcessorFactory : IAddressProcessorFactory
         }
         
         // We don't want to log whenever we are creating composite, because its contained processors are already logged
-        if (geocoder != null && ValidatorType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
+        if (geocoder != null && GeocoderType != ResultProvider.Composite && AddressValidationConfig.GetSetting("EnableLogging").ToLower() == "true")
         {
             geocoder = new LoggingAddressGeocoder(geocoder);
         }

@@ -3,10 +3,9 @@ namespace CYNONOR.AddressValidation.Base
     public interface IAddressProcessorFactory
     {        
         /// <summary>
-        /// Both methods take a ResultProvider to choose the implementation, whatever the parameter
-        /// name says.
+        /// Both methods take a ResultProvider to choose the implementation.
         /// </summary>
-        IAddressGeocoder GeocoderGet(ResultProvider ValidatorType);
+        IAddressGeocoder GeocoderGet(ResultProvider GeocoderType);
         IAddressValidator ValidatorGet(ResultProvider ValidatorType);
     }
 }
