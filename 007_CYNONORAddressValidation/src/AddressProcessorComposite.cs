@@ -60,7 +60,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
         // threading on.
         if (AddressValidationConfig.GetSetting("EnableMultiThreading").ToLower() == "true")
         {
-            List<Func<IAddress, AddressProcessResult>> _taskList = new List<Func<IAddress, AddressProcessResult>>();
+            List<Func<IAddress, AddressProcessResult>> taskList = new List<Func<IAddress, AddressProcessResult>>();
 
             foreach (var validator in _validatorList)
             {
@@ -68,13 +68,12 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
                 {
                     // Validators that decline the address are left out, so the sub-result count
                     // can be smaller than the configured list.
-                    Func<IAddress, AddressProcessResult> asyncValidate = validator.Validate;
-                    _taskList.Add(asyncValidate);
+                    taskList.Add(validator.Validate);
                 }
             }
             // Blocks until every validator returns; an exception in any one of them comes back
             // through EndInvoke and ends the whole call.
-            AddressProcessResult result = ExecuteInParallel(_taskList, Address);
+            AddressProcessResult result = ExecuteInParallel(taskList, Address);
             CompositeResultUpdate(result, Address);
             return result;
         }
@@ -102,9 +101,9 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     {
         List<AddressProcessResult> arResults = new List<AddressProcessResult>();
 
-        foreach (IAddress _address in AddressList)
+        foreach (IAddress address in AddressList)
         {
-            arResults.Add(Validate(_address));
+            arResults.Add(Validate(address));
         }
 
         return arResults;
@@ -122,18 +121,17 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     /// <returns>Address.AddressProcessResult</returns>
     public AddressProcessResult Geocode(IAddress Address)
     {
-        List<Func<IAddress, AddressProcessResult>> _taskList = new List<Func<IAddress, AddressProcessResult>>();
+        List<Func<IAddress, AddressProcessResult>> taskList = new List<Func<IAddress, AddressProcessResult>>();
 
         foreach (var geocoder in _geocoderList)
         {
             if (geocoder.CanGeocode(Address))
             {
-                Func<IAddress, AddressProcessResult> asyncGeocode = geocoder.Geocode;
-                _taskList.Add(asyncGeocode);
+                taskList.Add(geocoder.Geocode);
             }
         }
 
-        var result = ExecuteInParallel(_taskList, Address);
+        var result = ExecuteInParallel(taskList, Address);
         CompositeResultUpdate(result, Address);
         return result;
     }
@@ -146,9 +144,9 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
     public List<AddressProcessResult> GeocodeList(List<IAddress> AddressList)
     {
         List<AddressProcessResult> arResult = new List<AddressProcessResult>();
-        foreach (IAddress _address in AddressList)
+        foreach (IAddress address in AddressList)
         {
-            arResult.Add(Geocode(_address));
+            arResult.Add(Geocode(address));
         }
 
         return arResult;
@@ -243,7 +241,7 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
         {
             // A valid result geocodes the cleansed address, so the corrected ZIP+4 from validation
             // is used.
-            geocode_result = geocoder.Geocode((IAddress)Result.Address);
+            geocode_result = geocoder.Geocode(Result.Address);
         }
         else
         {
@@ -284,42 +282,42 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
             Result.ResultType = Result.SubResults[0].ResultType;
         }
 
-        foreach (AddressProcessResult _address_process_result in Result.SubResults)
+        foreach (AddressProcessResult subResult in Result.SubResults)
         {
             //sub result already prioritized
-            if (_address_process_result.IsValid)
-                if (_address_process_result.ResultType == ResultType.AddressValidation)
+            if (subResult.IsValid)
+                if (subResult.ResultType == ResultType.AddressValidation)
                 {
                     // Checks provider priority using the configured validator order; a
                     // lower-priority valid result never replaces a higher-priority one.
-                    if (_address_process_result.ResultProvider.IsBetterThan(_validatorProviderList, Result.ResultProvider))
+                    if (subResult.ResultProvider.IsBetterThan(_validatorProviderList, Result.ResultProvider))
                     {
-                        ResultCopy(_address_process_result, Result);
+                        ResultCopy(subResult, Result);
                     }
                     // if the composite result comes from Melissa, MapPointWebService or BingMaps, take zip4, dp and cd from this result
                     if (Result.ResultProvider == ResultProvider.Melissa || Result.ResultProvider == ResultProvider.MapPointWebService || Result.ResultProvider == ResultProvider.BingMaps)
                     {
                         // Result.Address is the same object as the copied sub-result's Address, so
                         // this also changes that sub-result.
-                        Result.Address.PostalCodeExtended = _address_process_result.Address.PostalCodeExtended;
-                        Result.Address.DeliveryPoint = _address_process_result.Address.DeliveryPoint;
-                        Result.Address.CheckDigit = _address_process_result.Address.CheckDigit;
+                        Result.Address.PostalCodeExtended = subResult.Address.PostalCodeExtended;
+                        Result.Address.DeliveryPoint = subResult.Address.DeliveryPoint;
+                        Result.Address.CheckDigit = subResult.Address.CheckDigit;
                     }
 
                     // Delivery type always comes from the Melissa result when that result is valid,
                     // whichever provider won.
-                    if (_address_process_result.ResultProvider == ResultProvider.Melissa && _address_process_result.IsValid)
+                    if (subResult.ResultProvider == ResultProvider.Melissa && subResult.IsValid)
                     {
-                        Result.Address.DeliveryType = _address_process_result.Address.DeliveryType;
+                        Result.Address.DeliveryType = subResult.Address.DeliveryType;
                     }
                 }
-                else if (_address_process_result.ResultType == ResultType.AddressGeocode)
+                else if (subResult.ResultType == ResultType.AddressGeocode)
                 {
                     // Geocoding results are ranked by LatLong quality rather than by provider
                     // order.
-                    if ( _address_process_result.LatLong.IsBetterThan(Result.LatLong))
+                    if ( subResult.LatLong.IsBetterThan(Result.LatLong))
                     {
-                        ResultCopy(_address_process_result, Result);
+                        ResultCopy(subResult, Result);
                     }
                 }
         }
@@ -334,20 +332,20 @@ public class AddressProcessorComposite : IAddressValidator, IDisposable, IAddres
             Result.Address.PostalCode = Address.PostalCode;
             Result.Address.PostalCodeExtended = Address.PostalCodeExtended;
             // copy the footnote, dpv as well
-            AddressProcessResult mmaResult = null;
+            AddressProcessResult melissaResult = null;
             // Only the first Melissa sub-result is used for the DPV data.
-            foreach (AddressProcessResult _address_process_result in Result.SubResults)
+            foreach (AddressProcessResult subResult in Result.SubResults)
             {
-                if (_address_process_result.ResultProvider == ResultProvider.Melissa)
+                if (subResult.ResultProvider == ResultProvider.Melissa)
                 {
-                    mmaResult = _address_process_result;
+                    melissaResult = subResult;
                     break;
                 }
             }
-            if (mmaResult != null)
+            if (melissaResult != null)
             {
-                Result.DPVFootnotes = mmaResult.DPVFootnotes;
-                Result.DPVResult = mmaResult.DPVResult;
+                Result.DPVFootnotes = melissaResult.DPVFootnotes;
+                Result.DPVResult = melissaResult.DPVResult;
             }
         }
     }

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.ServiceModel.Channels;
 using System.ServiceModel;
-using cynonor = CYNONOR.AddressValidation.Base;
 using BMGeoService = CYNONOR.AddressValidation.BingMapsGeocodeService;
 using CYNONOR.AddressValidation.Logging;
 
@@ -25,9 +24,9 @@ namespace CYNONOR.AddressValidation.Adapters
             return new BMGeoService.GeocodeServiceClient(binding, endPoint);
         }
 
-        protected override Base.AddressProcessResult AddressFind(cynonor.IAddress Address, Base.ResultType AddressResultType)
+        protected override Base.AddressProcessResult AddressFind(Base.IAddress Address, Base.ResultType AddressResultType)
         {
-            Base.AddressProcessResult addressResult = new Base.AddressProcessResult() { IsValid = false, ResultProvider = cynonor.ResultProvider.BingMaps, ResultType = AddressResultType };
+            Base.AddressProcessResult addressResult = new Base.AddressProcessResult() { IsValid = false, ResultProvider = Base.ResultProvider.BingMaps, ResultType = AddressResultType };
 
             //call Bing geocode service
             BMGeoService.Address bingAddress = new BMGeoService.Address()
@@ -39,12 +38,12 @@ namespace CYNONOR.AddressValidation.Adapters
                 CountryRegion = Address.CountryCode
             };
 
-            BMGeoService.GeocodeOptions gOptions = new BMGeoService.GeocodeOptions
+            BMGeoService.GeocodeOptions options = new BMGeoService.GeocodeOptions
             {
                 Filters = new BMGeoService.FilterBase[] { new BMGeoService.ConfidenceFilter() },
                 Count = 1
             };
-            ((BMGeoService.ConfidenceFilter)gOptions.Filters[0]).MinimumConfidence = BMGeoService.Confidence.High;
+            ((BMGeoService.ConfidenceFilter)options.Filters[0]).MinimumConfidence = BMGeoService.Confidence.High;
 
             string key = Base.AddressValidationConfig.GetSetting("BingMapsKey");
 
@@ -52,7 +51,7 @@ namespace CYNONOR.AddressValidation.Adapters
             {
                 Address = bingAddress,
                 Credentials = new BMGeoService.Credentials() { ApplicationId = key },
-                Options = gOptions
+                Options = options
             };
 
             BMGeoService.GeocodeResponse response = AutoRetryGeocode(request);
@@ -67,13 +66,13 @@ namespace CYNONOR.AddressValidation.Adapters
                 // A success can carry no result list.
                 if (response.Results != null && response.Results.Length > 0 && IsResultGood(response.Results[0]))
                 {
-                    BMGeoService.Address r = response.Results[0].Address;
+                    BMGeoService.Address resultAddress = response.Results[0].Address;
                     addressResult.IsValid = true;
-                    addressResult.Address = new cynonor.AddressCleansed
+                    addressResult.Address = new Base.AddressCleansed
                     {
                         StreetAddress = Address.StreetAddress,
-                        City = r.Locality,
-                        StateProvince = r.AdminDistrict,
+                        City = resultAddress.Locality,
+                        StateProvince = resultAddress.AdminDistrict,
                         CountryCode = Address.CountryCode,
                         IsValid = true
                     };
@@ -81,7 +80,7 @@ namespace CYNONOR.AddressValidation.Adapters
                     //Postal code zone is in ZIP or ZIP + 4 format
                     //Postal code format: #####-####
                     //Canada Postal code format: A#A #A#
-                    string postalCode = r.PostalCode;
+                    string postalCode = resultAddress.PostalCode;
                     // The postal code is split at the first separator when it is past position 0.
                     // For example, "12345-6789" gives "12345" and "6789", and "K1A 0B1" gives
                     // "K1A" and "0B1". A missing postal code stays null.
@@ -115,7 +114,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
                     if (addressResult.Address == null)
                     {
-                        addressResult.Address = new cynonor.AddressCleansed();
+                        addressResult.Address = new Base.AddressCleansed();
                     }
                     addressResult.Address.AddressType = response.Results[0].EntityType;
                 }
@@ -193,21 +192,20 @@ namespace CYNONOR.AddressValidation.Adapters
 
         private void GetLatLong(Base.AddressProcessResult Result, BMGeoService.GeocodeLocation[] Locations, string EntityType)
         {
-            List<int> orders = new List<int>();
-            int x = 0;
+            int best = 0;
 
             //determine priority of latlong returned based on LatLongSource
             for (int i = 1; i < Locations.Length; i++)
             {
-                if (IsLatLongBetter(Locations[x].CalculationMethod, Locations[i].CalculationMethod))
+                if (IsLatLongBetter(Locations[best].CalculationMethod, Locations[i].CalculationMethod))
                 {
-                    x = i;
+                    best = i;
                 }
             }
 
-            Result.LatLong.Latitude = Convert.ToDecimal(Locations[x].Latitude);
-            Result.LatLong.Longitude = Convert.ToDecimal(Locations[x].Longitude);
-            Result.LatLong.LatLongSource = GetLatLongSource(Locations[x].CalculationMethod, EntityType);
+            Result.LatLong.Latitude = Convert.ToDecimal(Locations[best].Latitude);
+            Result.LatLong.Longitude = Convert.ToDecimal(Locations[best].Longitude);
+            Result.LatLong.LatLongSource = GetLatLongSource(Locations[best].CalculationMethod, EntityType);
         }
 
         private int AssignLatLongOrder(string CalculationMethod)

@@ -15,7 +15,7 @@ namespace CYNONOR.AddressValidation.Adapters
         {
             // Binary encoding must come before the HTTP transport in the collection, because WCF
             // requires the transport element last.
-            BinaryMessageEncodingBindingElement element = new BinaryMessageEncodingBindingElement()
+            BinaryMessageEncodingBindingElement encodingElement = new BinaryMessageEncodingBindingElement()
             {
                 MaxReadPoolSize = 64,
                 MaxWritePoolSize = 16,
@@ -31,11 +31,11 @@ namespace CYNONOR.AddressValidation.Adapters
                 }
             };
 
-            HttpTransportBindingElement element1 = new HttpTransportBindingElement()
+            HttpTransportBindingElement transportElement = new HttpTransportBindingElement()
             {
                 ManualAddressing = false,
-                MaxBufferPoolSize = (long)0x80000,
-                MaxReceivedMessageSize = (long)0x10000,
+                MaxBufferPoolSize = 0x80000,
+                MaxReceivedMessageSize = 0x10000,
                 AllowCookies = false,
                 AuthenticationScheme = AuthenticationSchemes.Anonymous,
                 BypassProxyOnLocal = false,
@@ -51,8 +51,8 @@ namespace CYNONOR.AddressValidation.Adapters
 
             return new CustomBinding(new BindingElementCollection
 				{
-					element,
-					element1
+					encodingElement,
+					transportElement
 				});
         }
 

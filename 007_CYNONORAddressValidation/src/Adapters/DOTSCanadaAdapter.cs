@@ -66,14 +66,14 @@ namespace CYNONOR.AddressValidation.Adapters
 			// A new client is built for every address, and closed (or aborted on an error) after it.
 			BasicHttpBinding binding = new BasicHttpBinding();
 			EndpointAddress endpoint = new EndpointAddress(new Uri(AddressValidationConfig.GetSetting("DOTSServiceUrl"), UriKind.Absolute));
-			CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient DOTS = new CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient(binding, endpoint);
+			CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient client = new CYNONOR.AddressValidation.ServiceObjects.DOTSValidateCanadaSoapClient(binding, endpoint);
 
 			ServiceObjects.Address response;
 			string license = AddressValidationConfig.GetSetting("DOTSLicense");
 
 			try
 			{
-				response = DOTS.ValidateCanadianAddress(Address.StreetAddress, Address.City, Address.StateProvince, Address.PostalCode, license);
+				response = client.ValidateCanadianAddress(Address.StreetAddress, Address.City, Address.StateProvince, Address.PostalCode, license);
 
 				// Only a null Error counts as success, and only successes are counted.
 				if (response.Error == null)
@@ -105,11 +105,11 @@ namespace CYNONOR.AddressValidation.Adapters
 					result.ResultCode = response.Error.Number;
 					result.ResultDescription = response.Error.Desc;
 				}
-				DOTS.Close();
+				client.Close();
 			}
 			catch(Exception er)
 			{
-				DOTS.Abort();
+				client.Abort();
 				throw new ApplicationException("Error validating address with DOTS Web Service: " + er.ToString(), er);
 			}
 

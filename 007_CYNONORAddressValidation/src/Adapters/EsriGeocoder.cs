@@ -159,10 +159,10 @@ namespace CYNONOR.AddressValidation.Adapters
                         };
 
                         // Only street level and rooftop geocodes are treated as valid.
-                        LatLongSource[] gps = { LatLongSource.Address, LatLongSource.Rooftop };
+                        LatLongSource[] validSources = { LatLongSource.Address, LatLongSource.Rooftop };
                         // A matched address can still be invalid when it resolves only to a postal
                         // code or to the centre of an area.
-                        addressResult.IsValid = gps.Contains(addressResult.LatLong.LatLongSource);
+                        addressResult.IsValid = validSources.Contains(addressResult.LatLong.LatLongSource);
 
                         // The cleaned address is marked valid even when the result as a whole is
                         // not.

@@ -30,16 +30,16 @@ namespace CYNONOR.AddressValidation.Adapters
                 NAServerSolverParams solverParams = client.GetSolverParameters("Route");
                 solverParams.ReturnMap = false;
 
-                PropertySet[] propArry = new PropertySet[Request.WaypointList.Count];
+                PropertySet[] stopPropertySets = new PropertySet[Request.WaypointList.Count];
                 for (int i = 0; i < Request.WaypointList.Count; i++ )
                 {
-                    propArry[i] = new PropertySet();
-                    propArry[i].PropertyArray = new PropertySetProperty[2];
+                    stopPropertySets[i] = new PropertySet();
+                    stopPropertySets[i].PropertyArray = new PropertySetProperty[2];
                     // Stops are given as X = longitude and Y = latitude, in that order.
-                    propArry[i].PropertyArray[0] = new PropertySetProperty() { 
+                    stopPropertySets[i].PropertyArray[0] = new PropertySetProperty() { 
                         Key = "X", 
                         Value = Convert.ToDouble(Request.WaypointList[i].Longitude)};
-                    propArry[i].PropertyArray[1] = new PropertySetProperty()
+                    stopPropertySets[i].PropertyArray[1] = new PropertySetProperty()
                         {
                             Key = "Y",
                             Value = Convert.ToDouble(Request.WaypointList[i].Latitude) 
@@ -47,7 +47,7 @@ namespace CYNONOR.AddressValidation.Adapters
                 }
 
                 NAServerPropertySets props = new NAServerPropertySets();
-                props.PropertySets = propArry;
+                props.PropertySets = stopPropertySets;
                 (solverParams as NAServerRouteParams).Stops = props;
 
                 (solverParams as NAServerRouteParams).ReturnDirections = true;

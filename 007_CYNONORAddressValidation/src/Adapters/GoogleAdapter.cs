@@ -26,15 +26,15 @@ namespace CYNONOR.AddressValidation.Adapters
         protected override AddressProcessResult AddressFind(IAddress Address, ResultType AddressResultType)
         {
             AddressProcessResult result = new AddressProcessResult() { IsValid = false, ResultProvider = ResultProvider.Google, ResultType = AddressResultType };
-            string address, request;
+            string address, query;
 
             // The address is sent as one free-text line: "street, city, state postal".
             address = String.Format("{0}, {1}, {2} {3}", Address.StreetAddress, Address.City, Address.StateProvince,
                                         Address.PostalCode);
             address = HttpUtility.UrlEncode(address);
-            request = String.Format("sensor=false&address={0}", address);
+            query = String.Format("sensor=false&address={0}", address);
 
-            string url = GEOCODING_URL + request;
+            string url = GEOCODING_URL + query;
 
             GoogleGeocodeResult geocodeResult = JsonConvert.DeserializeObject<GoogleGeocodeResult>(Download(url));
 

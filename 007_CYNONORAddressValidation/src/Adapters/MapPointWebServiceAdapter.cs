@@ -64,8 +64,7 @@ namespace CYNONOR.AddressValidation.Adapters
 
 		public AddressProcessResult Geocode(IAddress Address)
 		{
-			var Result = ValidateAndGeocode(Address, ResultType.AddressGeocode);
-			return Result;
+			return ValidateAndGeocode(Address, ResultType.AddressGeocode);
 		}
 
 		/// <summary>
@@ -262,10 +261,8 @@ namespace CYNONOR.AddressValidation.Adapters
 				FindAddressSpec.Options = new MapPointWS.FindOptions();
 				FindAddressSpec.Options.ResultMask = MapPointWS.FindResultMask.LatLongFlag | MapPointWS.FindResultMask.EntityFlag | MapPointWS.FindResultMask.AddressFlag | MapPointWS.FindResultMask.MatchDetailsFlag | MapPointWS.FindResultMask.RooftopFlag;
 
-				var tmpCountryCode = Address.CountryCode;
-
 				// "US" and "USA", the codes that pass CanValidate, select the North America data source.
-				if (tmpCountryCode == "US" | tmpCountryCode == "USA")
+				if (Address.CountryCode == "US" | Address.CountryCode == "USA")
 					FindAddressSpec.DataSourceName = "MapPoint.NA";
 
 				Results = MapPoint.FindAddress(FindAddressSpec);

@@ -36,15 +36,15 @@ namespace CYNONOR.AddressValidation.Adapters
 		{
 			ParsedAddress result = new ParsedAddress();
 
-			bool result1 = false;
+			bool isParsed = false;
 			// Other country codes, including "USA", skip street parsing and return only last-line
 			// fields.
 			if (Address.CountryCode == "US")
-				result1 = (_melissa.Parse(Address.StreetAddress) != 0);
+				isParsed = (_melissa.Parse(Address.StreetAddress) != 0);
 			else if (Address.CountryCode == "CA")
-				result1 = (_melissa.ParseCanadian(Address.StreetAddress) != 0);
+				isParsed = (_melissa.ParseCanadian(Address.StreetAddress) != 0);
 
-			if (result1)
+			if (isParsed)
 			{
 				result.StreetAddress = Address.StreetAddress;
                 result.CountryCode = Address.CountryCode;

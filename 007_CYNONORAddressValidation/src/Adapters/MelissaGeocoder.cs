@@ -54,8 +54,7 @@ namespace CYNONOR.AddressValidation.Adapters
 				// the lookup falls through to the ZIP-only path.
 				const string query = "select z4.ZipCode, z4.Zip4, z4.Latitude, z4.Longitude, z4.StatusCode, v.value as MelissaGeoVersion from US_ZipCode_Zip4_Final z4, sys.fn_listextendedproperty('version', 'schema', 'dbo', 'table', 'US_ZipCode_Zip4_Final', default, default) v where ZipCode = @ZipCode and Zip4 = @Zip4";
 				// SingleOrDefault throws if a ZIP/ZIP4 pair matches more than one row.
-				var openAddress = cn.Query<US_ZipCode_Zip4>(query, new { ZipCode, Zip4 }).SingleOrDefault();
-				return openAddress;
+				return cn.Query<US_ZipCode_Zip4>(query, new { ZipCode, Zip4 }).SingleOrDefault();
 			}
 		}
 
@@ -66,8 +65,7 @@ namespace CYNONOR.AddressValidation.Adapters
 				cn.Open();
 				// The version still comes from the ZIP+4 table's property, not from US_ZipCode.
 				const string query = "select z.ZipCode, z.Latitude, z.Longitude, z.StatusCode, v.value as MelissaGeoVersion from US_ZipCode z, sys.fn_listextendedproperty('version', 'schema', 'dbo', 'table', 'US_ZipCode_Zip4_Final', default, default) v where z.ZipCode = @ZipCode and z.IsActive = 1";
-				var openAddress = cn.Query<US_ZipCode>(query, new { ZipCode }).SingleOrDefault();
-				return openAddress;
+				return cn.Query<US_ZipCode>(query, new { ZipCode }).SingleOrDefault();
 			}
 		}
 
@@ -83,24 +81,24 @@ namespace CYNONOR.AddressValidation.Adapters
 
 			try
 			{
-				US_ZipCode_Zip4 defaultAddress = GetZip4Info(ZipCode, Zip4);
+				US_ZipCode_Zip4 zip4Info = GetZip4Info(ZipCode, Zip4);
 
-				if (defaultAddress != null)
+				if (zip4Info != null)
 				{
 
 					// A null StatusCode throws here and is rethrown as an ApplicationException
 					// below.
-					if (defaultAddress.StatusCode.StartsWith("9") ||
-						defaultAddress.StatusCode.StartsWith("7") ||
-						defaultAddress.StatusCode.StartsWith("4E") ||
-						defaultAddress.StatusCode.StartsWith("BE") ||
-						defaultAddress.StatusCode.StartsWith("RE") ||
-						defaultAddress.StatusCode == "R")
+					if (zip4Info.StatusCode.StartsWith("9") ||
+						zip4Info.StatusCode.StartsWith("7") ||
+						zip4Info.StatusCode.StartsWith("4E") ||
+						zip4Info.StatusCode.StartsWith("BE") ||
+						zip4Info.StatusCode.StartsWith("RE") ||
+						zip4Info.StatusCode == "R")
 					{
 						result.IsValid = true;
-						result.LatLong.Latitude = defaultAddress.Latitude;
-						result.LatLong.Longitude = defaultAddress.Longitude;
-						result.ResultProviderVersion = defaultAddress.MelissaGeoVersion;
+						result.LatLong.Latitude = zip4Info.Latitude;
+						result.LatLong.Longitude = zip4Info.Longitude;
+						result.ResultProviderVersion = zip4Info.MelissaGeoVersion;
 
 						// A ZIP4 of "0000" marks a ZIP-level row, so the point is the ZIP center
 						// whatever the status code.
@@ -108,7 +106,7 @@ namespace CYNONOR.AddressValidation.Adapters
 						{
 							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 						}
-						else if (defaultAddress.StatusCode == "R")
+						else if (zip4Info.StatusCode == "R")
 						{
 							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
 						}
@@ -117,13 +115,13 @@ namespace CYNONOR.AddressValidation.Adapters
 							result.LatLong.LatLongSource = Base.LatLongSource.Address;
 						}
 					}
-					else if (defaultAddress.StatusCode == "5")
+					else if (zip4Info.StatusCode == "5")
 					{
 						result.IsValid = true;
-						result.LatLong.Latitude = defaultAddress.Latitude;
-						result.LatLong.Longitude = defaultAddress.Longitude;
+						result.LatLong.Latitude = zip4Info.Latitude;
+						result.LatLong.Longitude = zip4Info.Longitude;
 						result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
-						result.ResultProviderVersion = defaultAddress.MelissaGeoVersion;
+						result.ResultProviderVersion = zip4Info.MelissaGeoVersion;
 					}
 					else
 					{
@@ -134,17 +132,17 @@ namespace CYNONOR.AddressValidation.Adapters
 				{
 					// With no ZIP+4 row, only an active ZIP whose status is "5" gives a result;
 					// any other case leaves IsValid false.
-					var original = GetZipCode(ZipCode);
+					var zipCodeInfo = GetZipCode(ZipCode);
 
-					if (original != null)
+					if (zipCodeInfo != null)
 					{
-						if (original.StatusCode == "5")
+						if (zipCodeInfo.StatusCode == "5")
 						{
 							result.IsValid = true;
-							result.LatLong.Latitude = original.Latitude;
-							result.LatLong.Longitude = original.Longitude;
+							result.LatLong.Latitude = zipCodeInfo.Latitude;
+							result.LatLong.Longitude = zipCodeInfo.Longitude;
 							result.LatLong.LatLongSource = Base.LatLongSource.PostalCode;
-							result.ResultProviderVersion = original.MelissaGeoVersion;
+							result.ResultProviderVersion = zipCodeInfo.MelissaGeoVersion;
 						}
 					}
 				}
@@ -162,8 +160,7 @@ namespace CYNONOR.AddressValidation.Adapters
 			using (SqlConnection cn = new SqlConnection(Database.GeographyConnection))
 			{
 				cn.Open();
-				var openAddress = cn.Query<CA_PostalCode_LatLong>("uspCanadaGeocode", new { PostalCode, PostalCodeExtended }, commandTimeout: default(int?), commandType: System.Data.CommandType.StoredProcedure).SingleOrDefault();				
-				return openAddress;
+				return cn.Query<CA_PostalCode_LatLong>("uspCanadaGeocode", new { PostalCode, PostalCodeExtended }, commandTimeout: default(int?), commandType: System.Data.CommandType.StoredProcedure).SingleOrDefault();
 			}
 		}
 
@@ -176,12 +173,12 @@ namespace CYNONOR.AddressValidation.Adapters
 			result.LatLong.LatLongSource = Base.LatLongSource.Other;
 			result.IsValid = false;
 
-			var openAddress = GetPostalCodeInfo(Address.PostalCode, Address.PostalCodeExtended);
+			var postalCodeInfo = GetPostalCodeInfo(Address.PostalCode, Address.PostalCodeExtended);
 			// A zero latitude or longitude is treated as no data, not as a real coordinate.
-			if (openAddress != null && openAddress.Latitude != 0 && openAddress.Longitude != 0)
+			if (postalCodeInfo != null && postalCodeInfo.Latitude != 0 && postalCodeInfo.Longitude != 0)
 			{
-				result.LatLong.Latitude = openAddress.Latitude;
-				result.LatLong.Longitude = openAddress.Longitude;
+				result.LatLong.Latitude = postalCodeInfo.Latitude;
+				result.LatLong.Longitude = postalCodeInfo.Longitude;
 				result.LatLong.LatLongSource = Base.LatLongSource.Address;
 				result.IsValid = true;
 			}

@@ -20,7 +20,7 @@ namespace CYNONOR.AddressValidation.Logging
 
         public void Log(string Address, string City, string StateProvince, string PostalCode, string CountryCode, string Error)
         {
-            string l = string.Format("\"{0}\",\"{1}\",\"{2}\",\"{3}\",\"{4}\",\"{5}\",\"{6}\",\"{7}\"", DateTime.Now, CsvField(Address), CsvField(City), CsvField(StateProvince), CsvField(PostalCode), CsvField(CountryCode), this._ipAddress, CsvField(Error));
+            string line = string.Format("\"{0}\",\"{1}\",\"{2}\",\"{3}\",\"{4}\",\"{5}\",\"{6}\",\"{7}\"", DateTime.Now, CsvField(Address), CsvField(City), CsvField(StateProvince), CsvField(PostalCode), CsvField(CountryCode), this._ipAddress, CsvField(Error));
 
             // The lock is static, so writes from all instances in the process are serialized on
             // the one shared file path.
@@ -28,7 +28,7 @@ namespace CYNONOR.AddressValidation.Logging
             {
                 using (StreamWriter writer = new StreamWriter(_logFile, true))
                 {
-                    writer.WriteLine(l);
+                    writer.WriteLine(line);
                 }
             }
         }
