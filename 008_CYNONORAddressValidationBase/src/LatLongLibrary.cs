@@ -16,11 +16,10 @@ namespace CYNONOR.AddressValidation.Base
         public static double DistanceCalculate(decimal Latitude1, decimal Longitude1, decimal Latitude2, decimal Longitude2)
         {
             double R = 3958.74827; // mi
-            // Despite the names, lat2 and lon2 are the differences in latitude and longitude in
-            // radians.
-            double lat2 = Convert.ToDouble(Latitude2 - Latitude1) * Math.PI / 180;
-            double lon2 = Convert.ToDouble(Longitude2 - Longitude1) * Math.PI / 180;
-            double a = Math.Sin(lat2 / 2) * Math.Sin(lat2 / 2) + Math.Cos(Convert.ToDouble(Latitude1) * Math.PI / 180) * Math.Cos(Convert.ToDouble(Latitude2) * Math.PI / 180) * Math.Sin(lon2 / 2) * Math.Sin(lon2 / 2);
+            // dLat and dLon are the differences in latitude and longitude in radians.
+            double dLat = Convert.ToDouble(Latitude2 - Latitude1) * Math.PI / 180;
+            double dLon = Convert.ToDouble(Longitude2 - Longitude1) * Math.PI / 180;
+            double a = Math.Sin(dLat / 2) * Math.Sin(dLat / 2) + Math.Cos(Convert.ToDouble(Latitude1) * Math.PI / 180) * Math.Cos(Convert.ToDouble(Latitude2) * Math.PI / 180) * Math.Sin(dLon / 2) * Math.Sin(dLon / 2);
             // Atan2 keeps the result stable for nearly coincident and nearly antipodal points.
             double c = 2 * Math.Atan2(Math.Sqrt(a), Math.Sqrt(1 - a));
             return R * c;
