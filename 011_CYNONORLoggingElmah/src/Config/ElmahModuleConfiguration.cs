@@ -25,10 +25,10 @@ namespace CYNONOR.Logging.Elmah.Config
 
         protected override object GetElementKey(System.Configuration.ConfigurationElement element)
         {
-            var ar = element as ElmahModuleElement;
-            if (ar == null) throw (new System.ArgumentNullException());
+            var moduleElement = element as ElmahModuleElement;
+            if (moduleElement == null) throw (new System.ArgumentNullException());
             // Name is the key, so two modules with the same name cannot both be listed.
-            return ar.Name;
+            return moduleElement.Name;
         }
     }
 }
