@@ -386,9 +386,9 @@ Imports Microsoft.Win32
     ''' <summary>
     ''' Module handle from LoadLibraryEx; Close releases it with FreeLibrary.
     ''' </summary>
-    Private _HResultZIPFOURce As IntPtr
-    Private _HResultRTL70 As IntPtr
-    Private _HResultVCL70 As IntPtr
+    Private _ZIPFOURceModuleHandle As IntPtr
+    Private _RTL70ModuleHandle As IntPtr
+    Private _VCL70ModuleHandle As IntPtr
     Private _MoveComplyStartListOptions As ZIPFOURceEncode.TEncodingOptions
     Private Const MAXADDRLEN As Integer = 50
     Private Const MAXCITYLEN As Integer = 28
@@ -438,18 +438,18 @@ Imports Microsoft.Win32
         ' The registry path is concatenated directly, so it must end with a path separator. When
         ' the key or value is absent, the bare file name is used and Windows applies its normal
         ' search. The trailing null is stripped again before the path goes into an error message.
-        Dim [lib] As String = GetZIPFOURceInstallLocation() & "ZIPFOURce.dll" + vbNullChar
+        Dim DllPath As String = GetZIPFOURceInstallLocation() & "ZIPFOURce.dll" + vbNullChar
         ' Flag 8 is LOAD_WITH_ALTERED_SEARCH_PATH. With a full path, the DLLs that ZIPFOURce.dll
         ' depends on are searched for in its own folder before the usual locations.
-        _HResultZIPFOURce = LoadLibraryEx([lib], IntPtr.Zero, 8)
+        _ZIPFOURceModuleHandle = LoadLibraryEx(DllPath, IntPtr.Zero, 8)
 
-        If _HResultZIPFOURce.ToInt32 = 0 Then
-            Dim Err As New Text.StringBuilder(512)
+        If _ZIPFOURceModuleHandle.ToInt32 = 0 Then
+            Dim ErrorText As New Text.StringBuilder(512)
             ' &H1000 is FORMAT_MESSAGE_FROM_SYSTEM, turning the Win32 error code from the failed
             ' load into text; the path is appended after it.
-            FormatMessage(&H1000, 0, Marshal.GetLastWin32Error(), 0, Err, Err.Capacity, 0)
-            Err.Append([lib].Replace(vbNullChar, "") + " Or one of it's components could not be found." + vbCrLf)
-            Throw New Fentaro.ZIPFOURce.ZIPFOURceException(Err.ToString)
+            FormatMessage(&H1000, 0, Marshal.GetLastWin32Error(), 0, ErrorText, ErrorText.Capacity, 0)
+            ErrorText.Append(DllPath.Replace(vbNullChar, "") + " Or one of it's components could not be found." + vbCrLf)
+            Throw New Fentaro.ZIPFOURce.ZIPFOURceException(ErrorText.ToString)
         End If
 
         ' Create Option Structure To Assign to ZIPFOURce Options When Starting a List
@@ -524,8 +524,8 @@ Imports Microsoft.Win32
         FreePointers()
         ' Only the first Close frees the library that the constructor loaded; a Close after a
         ' later Open leaves it loaded for the calls that are bound to it.
-        Dim Result As IntPtr = If(_HResultZIPFOURce = IntPtr.Zero, New IntPtr(1), FreeLibrary(_HResultZIPFOURce))
-        _HResultZIPFOURce = IntPtr.Zero
+        Dim Result As IntPtr = If(_ZIPFOURceModuleHandle = IntPtr.Zero, New IntPtr(1), FreeLibrary(_ZIPFOURceModuleHandle))
+        _ZIPFOURceModuleHandle = IntPtr.Zero
         ' The Boolean and numeric properties read False or 0 after Close, and the message sizes
         ' stay MAXMSGLEN for the next Open. The message properties keep their last text.
         _EncoderInformation = Nothing
@@ -699,21 +699,19 @@ Imports Microsoft.Win32
         Dim CountListsStr As Integer = 0
 
         Dim ListsIn As String() = Nothing
-        Const Z As Char = Chr(0)
 
         ' Starting at zero makes the Finally a no-op if allocation never happened.
-        ListsPointer = New IntPtr(0)
+        ListsPointer = IntPtr.Zero
         Try
             ListsStdCall(IntPtr.Zero, SizeListsStr, CountListsStr)
-            ListsStr = "".PadRight(SizeListsStr + 1, Z)
+            ListsStr = "".PadRight(SizeListsStr + 1, ASCIINUL)
             ListsPointer = Marshal.StringToHGlobalAnsi(ListsStr)
             ListsStdCall(ListsPointer, SizeListsStr, CountListsStr)
             ListsStr = Marshal.PtrToStringAnsi(ListsPointer)
             ' Dropping the final CR LF keeps Split from adding an empty last entry. With no lists
             ' the result is a one-element array holding an empty string.
-            If ListsStr.EndsWith(Chr(13) + Chr(10)) Then ListsStr = Left(ListsStr, ListsStr.Length - 2)
-            ReDim ListsIn(CountListsStr)
-            ListsIn = ListsStr.Split(New String() {Chr(13) + Chr(10)}, StringSplitOptions.None)
+            If ListsStr.EndsWith(vbCrLf) Then ListsStr = Left(ListsStr, ListsStr.Length - 2)
+            ListsIn = ListsStr.Split(New String() {vbCrLf}, StringSplitOptions.None)
 
             Return ListsIn
         Finally
@@ -993,7 +991,6 @@ Imports Microsoft.Win32
             Try
                 Return Convert.ToDateTime(Text.Encoding.ASCII.GetString(_EncoderStatus.AreaCodeLookUpDate))
             Catch ex As Exception
-                Dim EM As String = ex.Message
                 Return #1/1/1900# ' If this date is returned, the AreaCode data is not installed
             End Try
         End Get

@@ -241,7 +241,6 @@ Public Class ZIPFOURceEncode
         ''' their type name, not their contents.
         ''' </summary>
         Public Function ToValuesString() As String
-            Dim v As New System.Text.StringBuilder
             Dim sb As New System.Text.StringBuilder
             sb.AppendLine("{" & Me.GetType().ToString & "}")
             For Each fld In Me.GetType.GetFields
@@ -1294,44 +1293,38 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property AreaCode() As String
         Get
-            Dim temp As String = _AreaCode.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _AreaCode.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
     Public ReadOnly Property CarrierRoute() As String
         Get
-            Dim temp As String = _CarrierRoute.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _CarrierRoute.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
     Public ReadOnly Property CheckDigit() As String
         Get
-            Dim temp As String = _CheckDigit.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _CheckDigit.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
     Public ReadOnly Property CongressionalDistrict() As String
         Get
-            Dim temp As String = _CongressionalDistrict.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _CongressionalDistrict.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
 
     Public ReadOnly Property DayLightSavingsIndicator() As Boolean
         Get
-            Dim temp As Boolean = _DayLightSavingsIndicator
-            Return temp
+            Return _DayLightSavingsIndicator
         End Get
     End Property
 
     Public ReadOnly Property DeliveryPoint() As String
         Get
-            Dim temp As String = _DeliveryPoint.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _DeliveryPoint.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
@@ -1381,23 +1374,20 @@ Public Class ZIPFOURceEncode
         Get
             ' This is the number of bytes the marshaller writes for the structure, and the size
             ' of the block that Encode allocates when it exceeds ENCODESIZE (1982).
-            Dim temp As Integer = Marshal.SizeOf(_EncodingInformation)
-            Return temp
+            Return Marshal.SizeOf(_EncodingInformation)
         End Get
     End Property
 
     Public ReadOnly Property EncodingOptionsSize() As Integer
         Get
             ' This must equal 107, the size Encode allocates for the options block.
-            Dim temp As Integer = Marshal.SizeOf(_Options)
-            Return temp
+            Return Marshal.SizeOf(_Options)
         End Get
     End Property
 
     Public ReadOnly Property EnhancedLineOfTravel() As String
         Get
-            Dim temp As String = _EnhancedLineOfTravel.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _EnhancedLineOfTravel.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
@@ -1409,16 +1399,14 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property FIPSCountyCode() As String
         Get
-            Dim temp As String = _FIPSCountyCode.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _FIPSCountyCode.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
     Public ReadOnly Property Footnotes() As String
         Get
             ' Spaces are removed as well, so "A1 N1" comes back as "A1N1".
-            Dim temp As String = _Footnotes.Trim.Replace(ASCIINUL, "").Replace(" ", "")
-            Return temp
+            Return _Footnotes.Trim.Replace(ASCIINUL, "").Replace(" ", "")
         End Get
     End Property
 
@@ -1436,15 +1424,13 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property GeoCoded() As Boolean
         Get
-            Dim temp As Boolean = _GeoCoded
-            Return temp
+            Return _GeoCoded
         End Get
     End Property
 
     Public ReadOnly Property LACSIndicator() As String
         Get
-            Dim temp As String = _LACSIndicator.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _LACSIndicator.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
@@ -1468,15 +1454,13 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property Latitude() As Double
         Get
-            Dim temp As Double = _Latitude
-            Return temp
+            Return _Latitude
         End Get
     End Property
 
     Public ReadOnly Property Longitude() As Double
         Get
-            Dim temp As Double = _Longitude
-            Return temp
+            Return _Longitude
         End Get
     End Property
 
@@ -1488,8 +1472,7 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property RecordType() As String
         Get
-            Dim temp As String = _RecordType.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _RecordType.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
@@ -1505,15 +1488,13 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property StatusCode() As Integer
         Get
-            Dim temp As Integer = _StatusCode
-            Return temp
+            Return _StatusCode
         End Get
     End Property
 
     Public ReadOnly Property StatusMessage() As String
         Get
-            Dim temp As String = _StatusMessage.Trim
-            Return temp
+            Return _StatusMessage.Trim
         End Get
     End Property
 
@@ -1525,8 +1506,7 @@ Public Class ZIPFOURceEncode
 
     Public ReadOnly Property TimeZone() As String
         Get
-            Dim temp As String = _TimeZone.Trim.Replace(ASCIINUL, "")
-            Return temp
+            Return _TimeZone.Trim.Replace(ASCIINUL, "")
         End Get
     End Property
 
@@ -1685,7 +1665,7 @@ Public Class ZIPFOURceEncode
     ''' here is freed in Finally, so results must be copied out before the Try block ends.
     ''' </summary>
     <MethodImpl(MethodImplOptions.Synchronized)> Public Sub Encode()
-        Dim lngTempMemBlockEncodeInfoPtr As IntPtr
+        Dim EncodingInformationPointer As IntPtr
         Dim IntPtrInAddressLine1 As IntPtr
         Dim IntPtrInAddressLine2 As IntPtr
         Dim IntPtrInAddressLine3 As IntPtr
@@ -1719,7 +1699,7 @@ Public Class ZIPFOURceEncode
         Dim IntPtrRawUrbanization As IntPtr
         Dim IntPtrRawCity As IntPtr
         Dim IntPtrRawCountyName As IntPtr
-        Dim IntptrRawCountry As IntPtr
+        Dim IntPtrRawCountry As IntPtr
         Dim IntPtrNcoaLinkQueryBusinessName As IntPtr
         Dim IntPtrNcoaLinkQueryPrefixName As IntPtr
         Dim IntPtrNcoaLinkQueryFirstName As IntPtr
@@ -1807,7 +1787,7 @@ Public Class ZIPFOURceEncode
             IntPtrRawUrbanization = Marshal.StringToHGlobalAnsi(_RawUrbanization)
             IntPtrRawCity = Marshal.StringToHGlobalAnsi(_RawCity)
             IntPtrRawCountyName = Marshal.StringToHGlobalAnsi(_RawCountyName)
-            IntptrRawCountry = Marshal.StringToHGlobalAnsi(_RawCountry)
+            IntPtrRawCountry = Marshal.StringToHGlobalAnsi(_RawCountry)
 
             IntPtrNcoaLinkQueryBusinessName = Marshal.StringToHGlobalAnsi(_NcoaLinkQueryBusinessName)
             IntPtrNcoaLinkQueryPrefixName = Marshal.StringToHGlobalAnsi(_NcoaLinkQueryPrefixName)
@@ -1884,7 +1864,7 @@ Public Class ZIPFOURceEncode
                 .UrbanizationSize = MAXCITYLEN + 1
                 .City = IntPtrRawCity
                 .CitySize = MAXCITYLEN + 1
-                .Country = IntptrRawCountry
+                .Country = IntPtrRawCountry
                 .CountrySize = MAXADDRLEN + 1
 
                 .NcoaLinkQueryBusinessName = IntPtrNcoaLinkQueryBusinessName
@@ -1904,11 +1884,11 @@ Public Class ZIPFOURceEncode
             ' StructureToPtr writes Marshal.SizeOf(TEncodingInformation) bytes into this block, the
             ' value EncodingInformationSize reports, and the engine reads the same layout back from
             ' it, so the block is never smaller than that.
-            lngTempMemBlockEncodeInfoPtr = Marshal.AllocHGlobal(Math.Max(ENCODESIZE, Marshal.SizeOf(_EncodingInformation)))
+            EncodingInformationPointer = Marshal.AllocHGlobal(Math.Max(ENCODESIZE, Marshal.SizeOf(_EncodingInformation)))
 
-            Marshal.StructureToPtr(_EncodingInformation, lngTempMemBlockEncodeInfoPtr, True)
+            Marshal.StructureToPtr(_EncodingInformation, EncodingInformationPointer, True)
 
-            _StatusCode = EncodeAddressStdCall(lngTempMemBlockEncodeInfoPtr)
+            _StatusCode = EncodeAddressStdCall(EncodingInformationPointer)
 
             ' A True result throws before any output is copied back, so every Out, Raw and code
             ' field keeps its value from Clear or from the previous record. StatusCode and
@@ -1919,7 +1899,7 @@ Public Class ZIPFOURceEncode
                 ' The engine writes its fixed-size results (codes, footnotes, flags and
                 ' coordinates) and the returned buffer sizes into the unmanaged block. The whole
                 ' structure is therefore read back before any of its fields are used.
-                _EncodingInformation = CType(Marshal.PtrToStructure(lngTempMemBlockEncodeInfoPtr,
+                _EncodingInformation = CType(Marshal.PtrToStructure(EncodingInformationPointer,
                                                                            GetType(TEncodingInformation)), TEncodingInformation)
                 ' PtrToStringAnsi with a length reads exactly that many bytes, embedded and
                 ' trailing NULs included, so these strings stay 51 characters long and the getters
@@ -1951,7 +1931,7 @@ Public Class ZIPFOURceEncode
                 _RawAddressLine1 = Marshal.PtrToStringAnsi(IntPtrRawAddressLine1, MAXADDRLEN + 1)
                 _RawUrbanization = Marshal.PtrToStringAnsi(IntPtrRawUrbanization, MAXCITYLEN + 1)
                 _RawCity = Marshal.PtrToStringAnsi(IntPtrRawCity, MAXCITYLEN + 1)
-                _RawCountry = Marshal.PtrToStringAnsi(IntptrRawCountry, MAXADDRLEN + 1)
+                _RawCountry = Marshal.PtrToStringAnsi(IntPtrRawCountry, MAXADDRLEN + 1)
                 _NcoaLinkQueryBusinessName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryBusinessName, MAXADDRLEN + 1)
                 _NcoaLinkQueryPrefixName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryPrefixName, MAXADDRLEN + 1)
                 _NcoaLinkQueryFirstName = Marshal.PtrToStringAnsi(IntPtrNcoaLinkQueryFirstName, MAXADDRLEN + 1)
@@ -2073,7 +2053,7 @@ Public Class ZIPFOURceEncode
             ' call, because an exception came first or an option skipped them, can be freed here
             ' without a check. Each free that is gated by an option flag mirrors the condition on
             ' its allocation, so keep every pair matched when adding a buffer.
-            Marshal.FreeHGlobal(lngTempMemBlockEncodeInfoPtr)
+            Marshal.FreeHGlobal(EncodingInformationPointer)
 
             Marshal.FreeHGlobal(IntPtrInAddressLine1)
             Marshal.FreeHGlobal(IntPtrInAddressLine2)
@@ -2116,7 +2096,7 @@ Public Class ZIPFOURceEncode
             Marshal.FreeHGlobal(IntPtrRawUrbanization)
             Marshal.FreeHGlobal(IntPtrRawCity)
             Marshal.FreeHGlobal(IntPtrRawCountyName)
-            Marshal.FreeHGlobal(IntptrRawCountry)
+            Marshal.FreeHGlobal(IntPtrRawCountry)
 
             Marshal.FreeHGlobal(IntPtrNcoaLinkQueryBusinessName)
             Marshal.FreeHGlobal(IntPtrNcoaLinkQueryPrefixName)
