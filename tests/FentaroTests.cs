@@ -5,7 +5,7 @@ using Xunit;
 namespace Geography.Tests
 {
     /// <summary>
-    /// Provider 4 (FENTARO) through the started services: the wrapper in 012 over the ZIPFOURce.dll
+    /// Provider 4 (FENTARO) through the started services: the wrapper in FentaroZIPFOURce over the ZIPFOURce.dll
     /// stand-in (stubs/ZIPFOURce) and its data file.
     /// </summary>
     public class FentaroTests : IClassFixture<WebProviderTests.Started>

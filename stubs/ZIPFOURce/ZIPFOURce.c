@@ -1,4 +1,4 @@
-/* Stand-in for ZIPFOURce.dll, the FENTARO ZIP+4 engine that 012_FentaroZIPFOURce wraps, and for the
+/* Stand-in for ZIPFOURce.dll, the FENTARO ZIP+4 engine that FentaroZIPFOURce wraps, and for the
  * kernel32 calls of that wrapper (LoadLibraryEx, FreeLibrary, FormatMessageA), which Mono reaches
  * through the dllmap in FentaroZIPFOURce.dll.config. The vendor's engine is a Windows DLL; this one
  * works on its own small data file, ZIPFOURceData.txt beside it, and has only the entry points that
